@@ -1,0 +1,2 @@
+Namespace Global.Pelvera.Windows.Application.Logging
+End Namespace

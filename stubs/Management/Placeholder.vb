@@ -1,0 +1,2 @@
+Namespace Global.Pelvera.Windows.Management
+End Namespace
