@@ -19,6 +19,8 @@ Imports System.ServiceProcess.ServiceController
 ''' </summary>
 Public NotInheritable Class Product
 
+    Private Const cModuleName As String = "Pelvera.ADChangeTracker.Common.Product"
+
     Public Const COMPANY_SHORT_NAME As String = "Pelvera"
 
     ''Banner Screen Texts

@@ -6,6 +6,7 @@ Namespace Channel.BaseClasses
     Public Class UIADCConnection : Inherits ADCConnection : Implements IDCInputOption
 
         Dim mDCInputOption As DomainControllerNameInputOptionEnum
+        Dim mDateRange, mStartDate, mEndDate As String
 
 #Region " Constructors "
 
@@ -36,9 +37,43 @@ Namespace Channel.BaseClasses
 
         End Sub
 
+        Public Sub New(ByVal HostName As String, ByVal DomainName As String, ByVal UserName As String, ByVal Password As String, ByVal DateRange As String, ByVal StartDate As String, ByVal EndDate As String)
+
+            MyBase.New(HostName, DomainName, UserName, Password)
+            mDateRange = DateRange : mStartDate = StartDate : mEndDate = EndDate
+
+        End Sub
+
 #End Region
 
 #Region " Properties "
+
+        Public Overridable Property DateRange() As String
+            Get
+                Return mDateRange
+            End Get
+            Set(ByVal Value As String)
+                mDateRange = Value
+            End Set
+        End Property
+
+        Public Overridable Property StartDate() As String
+            Get
+                Return mStartDate
+            End Get
+            Set(ByVal Value As String)
+                mStartDate = Value
+            End Set
+        End Property
+
+        Public Overridable Property EndDate() As String
+            Get
+                Return mEndDate
+            End Get
+            Set(ByVal Value As String)
+                mEndDate = Value
+            End Set
+        End Property
 
         ''' <summary>
         ''' Gets or sets DomainControllerNameInputOption.

@@ -1,2 +1,0 @@
-Namespace Global.Pelvera.Windows.Application.Logging
-End Namespace

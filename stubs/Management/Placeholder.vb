@@ -1,2 +1,0 @@
-Namespace Global.Pelvera.Windows.Management
-End Namespace
