@@ -3,11 +3,11 @@ Imports System.Text
 
 Namespace Global.Pelvera.Windows.Application.Text
 
-    ''' <summary>AES with a key derived from a pass phrase and salt (PBKDF2); text in, Base64 out.</summary>
+    ''' <summary>AES with a key derived from a pass phrase and salt (PasswordDeriveBytes, SHA1); text in, Base64 out.</summary>
     Public Class Cryptographer
 
         Private Shared Function CreateAes(ByVal passPhrase As String, ByVal salt As String, ByVal iterations As Integer, ByVal initVector As String, ByVal keySize As Integer) As RijndaelManaged
-            Dim key As New Rfc2898DeriveBytes(passPhrase, Encoding.ASCII.GetBytes(salt), iterations)
+            Dim key As New PasswordDeriveBytes(passPhrase, Encoding.ASCII.GetBytes(salt), "SHA1", iterations)
             Return New RijndaelManaged With {.Mode = CipherMode.CBC, .Key = key.GetBytes(keySize \ 8), .IV = Encoding.ASCII.GetBytes(initVector)}
         End Function
 
