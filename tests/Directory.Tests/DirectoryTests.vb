@@ -1,0 +1,30 @@
+Public Class DirectoryTests
+    Private Shared Function Setting(ByVal name As String, ByVal fallback As String) As String
+        Dim value As String = Environment.GetEnvironmentVariable(name)
+        Return If(String.IsNullOrEmpty(value), fallback, value)
+    End Function
+    Private Shared ReadOnly Host As String = Setting("SECURITY_AD_HOST", "localhost")
+    Private Shared ReadOnly User As String = Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
+    Private Shared ReadOnly Password As String = Setting("SECURITY_AD_PASSWORD", "Security#1")
+
+    <Fact>
+    Public Sub DefaultNamingContextIsReadFromTheDomainController()
+        Dim context As String = Nothing
+        Assert.True(Utilities.GetDefaultNamingContext(Host, User, Password, context))
+        Assert.Equal("LDAP://" & Host & "/DC=example,DC=test", context)
+    End Sub
+
+    <Fact>
+    Public Sub ADsOpenObjectExBindsTheDomainWithTheRightPassword()
+        Dim domain As Object = Nothing
+        Assert.True(Utilities.ADsOpenObjectEx("LDAP://" & Host & "/DC=example,DC=test", User, Password, domain))
+        Assert.Equal("DC=example,DC=test", domain.Get("distinguishedName"))
+    End Sub
+
+    <Fact>
+    Public Sub ADsOpenObjectExFailsWithAWrongPassword()
+        Dim domain As Object = Nothing
+        Assert.False(Utilities.ADsOpenObjectEx("LDAP://" & Host & "/DC=example,DC=test", User, Password & "x", domain))
+        Assert.Null(domain)
+    End Sub
+End Class
