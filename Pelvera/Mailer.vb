@@ -92,12 +92,13 @@ Namespace Global.Pelvera.DirectoryServices
         Private Function CreateAttachment(ByVal reportData As DataTable, ByVal attachmentFormat As String, ByVal isZipNeeded As Boolean) As String
             Dim folder As String = If(String.IsNullOrEmpty(exportFolder), Path.GetTempPath(), exportFolder)
             Dim name As String = reportName.Replace(":", "-").Replace("/", "-").Replace("=", "-").Replace("\", "-")
-            Dim viewer As Object = Activator.CreateInstance(GetType(Mailer).Assembly.GetType("Pelvera.ReportViewer.Manager.Main"), productName, productVersion, productShortName, folder, errorLogPath, isEvalVersion, String.Empty, evalRecordLimit, False, True, False, False) 'INTERIM
+            Dim viewer As New Global.Pelvera.ReportViewer.Manager.Main(productName, productVersion, productShortName, folder, errorLogPath, isEvalVersion, String.Empty, evalRecordLimit, False, False, True, False)
             For Each h As KeyValuePair(Of String, String) In headers
                 viewer.AddReportHeader(h.Key, h.Value)
             Next
             viewer.CreateReportUsingDataTable(reportData)
-            Dim file As String = viewer.Export(folder, name, attachmentFormat, True, "")
+            If Not viewer.Export(folder, name, attachmentFormat, True, "") Then Throw New IOException("The report could not be exported as " & attachmentFormat & ".")
+            Dim file As String = Path.Combine(folder, name & "." & If(attachmentFormat.ToUpper() = "XLS", "XLSX", attachmentFormat.ToUpper()))
             If isZipNeeded Then
                 Dim zip As String = Path.ChangeExtension(file, ".zip")
                 If IO.File.Exists(zip) Then IO.File.Delete(zip)

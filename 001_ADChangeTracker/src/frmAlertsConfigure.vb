@@ -527,7 +527,7 @@ Public Class frmAlertsConfigure
                 If Not Me.ListenerSettings Is Nothing Then
                     EventIDInfo = New List(Of EventInfoForAlerts)
                     For Each alertConfiguration In Me.ListenerSettings
-                        For Each eventInformation In alertConfiguration.EventIDInfo()
+                        For Each eventInformation In alertConfiguration.EventIDInfo
                             With DirectCast(eventInformation, EventInfoForAlerts)
                                 EventIDInfo.Add(New EventInfoForAlerts(.EventID, .EmailAlertConfigured, .SMTPServerName, .Sender, .Recipients, .AlertThreshold, .EventIDDescription))
                             End With
@@ -570,11 +570,11 @@ Public Class frmAlertsConfigure
                         Me.SetIntellisenseTextBox(Me.SenderBox, SenderValue)
 
                         AlertThresholdValue = New AutoCompleteStringCollection
-                        AlertThresholdValue.AddRange((From threshold In EventIDInfo Select threshold.AlertThreshold.ToString).Distinct.ToArray)
+                        AlertThresholdValue.AddRange((From threshold In EventIDInfo Select CStr(threshold.AlertThreshold)).Distinct.ToArray)
                         Me.SetIntellisenseTextBox(Me.AlertThresholdBox, AlertThresholdValue)
 
                         EventIDValue = New AutoCompleteStringCollection
-                        EventIDValue.AddRange((From Desc In EventIDInfo Select Desc.EventIDDescription.ToString).Distinct.ToArray)
+                        EventIDValue.AddRange((From Desc In EventIDInfo Select CStr(Desc.EventIDDescription)).Distinct.ToArray)
                         Me.SetIntellisenseTextBox(Me.DescriptionBox, EventIDValue)
                     End If
                 End If

@@ -36,7 +36,7 @@ Public Class frmChangeReports
         Me.ReportTree.ImageList = mdiADCTracker.img16by16
         ReportTree.Nodes.Clear()
         TreeViewHeaderLabel.Text = "Change History"
-        Me.tabReportTabs1.ImageList = mdiADCTracker.imgReportTabs
+        Me.tabReportTabs1.ImageList = mdiADCTracker.ImageList16x16
         ' Counts this window among the open ones.
         giActiveWindowsCount = CShort(giActiveWindowsCount + 1)
         tabReportTabs1.TabPages.Clear()
@@ -87,8 +87,8 @@ Public Class frmChangeReports
         If ShowTips Then
             ' Modal; setting the default instance to Nothing afterwards makes the next access
             ' create a fresh form.
-            My.Forms.frmTipsWindow.ShowDialog()
-            My.Forms.frmTipsWindow = Nothing
+            My.Forms.TipsForm.ShowDialog()
+            My.Forms.TipsForm = Nothing
         End If
     End Sub
     Private Sub ShowDescriptionPanel(ByRef pBlnShow As Boolean)
@@ -151,9 +151,9 @@ Public Class frmChangeReports
             With tabReportTabs1
                 .TabPages.Clear()
                 ' Tab names act as keys that GetSQLQuery compares, case-insensitively, against the
-                ' enum names. The last argument is an image index into imgReportTabs.
+                ' enum names. The last argument is an image index into ImageList16x16.
                 .TabPages.Add("all", Space(1) & "Show All Changes")
-                .TabPages.Add(ChangeAuditingTypeEnum.Add.ToString, Space(1) & "Only Added", 0)
+                .TabPages.Add(ChangeAuditingTypeEnum.Added.ToString, Space(1) & "Only Added", 0)
                 .TabPages.Add(ChangeAuditingTypeEnum.Modified.ToString, Space(1) & "Only Modified", 1)
                 .TabPages.Add(ChangeAuditingTypeEnum.Deleted.ToString, Space(1) & "Only Deleted", 2)
             End With
@@ -241,8 +241,8 @@ Public Class frmChangeReports
                     Dim strTabSQL As String = ""
                     strTab = tabReportTabs1.SelectedTab.Name
                     ' The "all" tab matches none of these names, so it adds no change-type filter.
-                    If (String.Compare(strTab, ChangeAuditingTypeEnum.Add.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0) Then
-                        strTabSQL = "[Change Type] = " & Quotes(ChangeAuditingTypeEnum.Add.ToString)
+                    If (String.Compare(strTab, ChangeAuditingTypeEnum.Added.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0) Then
+                        strTabSQL = "[Change Type] = " & Quotes(ChangeAuditingTypeEnum.Added.ToString)
                     ElseIf (String.Compare(strTab, ChangeAuditingTypeEnum.Modified.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0) Then
                         ' LIKE with a trailing % matches every change type that starts with the
                         ' Modified name, not only the exact value.
@@ -411,7 +411,7 @@ Public Class frmChangeReports
                     strEVSQL = "SELECT * FROM [" & strEVTableN & "] WHERE " & _
                     " [Object Path]=@ObjectPath" & _
                     " AND [Object Type]=@ObjectType" & _
-                    IIf(String.Equals(pObjName, ChangeAuditingTypeEnum.Add.ToString, StringComparison.InvariantCultureIgnoreCase), String.Empty, " AND ([Property Name]=@PropertyName OR [Property Name]='Name')") & _
+                    IIf(String.Equals(pObjName, ChangeAuditingTypeEnum.Added.ToString, StringComparison.InvariantCultureIgnoreCase), String.Empty, " AND ([Property Name]=@PropertyName OR [Property Name]='Name')") & _
                     " AND [Change made by]=@ChangeMadeBy" & _
                     " AND ([Change made on]>=@ChangeMadeOn" & _
                     " AND [Change made on]<DATEADD(second,1,@ChangeMadeOn" & _
@@ -517,7 +517,7 @@ Public Class frmChangeReports
     Private Sub EventViewerBanner_ItemClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles CloseEventViewerButton.Click
         fraEventViewer.Visible = False
         ' Keeps the main window's menu check in step with the pane being hidden.
-        mdiADCTracker.EventViewerMenuItem.Checked = False
+        mdiADCTracker.EventViewerPaneMenuItem.Checked = False
     End Sub
     Private Sub SelectShowModeOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshTreeButton.Click
         Me.Cursor = Cursors.WaitCursor
@@ -559,8 +559,8 @@ Public Class frmChangeReports
                 If Not tabReportTabs1.SelectedTab Is Nothing Then
                     Dim strTabSQL As String = ""
                     strTab = tabReportTabs1.SelectedTab.Name
-                    If (String.Compare(strTab, ChangeAuditingTypeEnum.Add.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0) Then
-                        strTabSQL = "A.[Change Type] = " & Quotes(ChangeAuditingTypeEnum.Add.ToString)
+                    If (String.Compare(strTab, ChangeAuditingTypeEnum.Added.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0) Then
+                        strTabSQL = "A.[Change Type] = " & Quotes(ChangeAuditingTypeEnum.Added.ToString)
                     ElseIf (String.Compare(strTab, ChangeAuditingTypeEnum.Modified.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0) Then
                         strTabSQL = "A.[Change Type] LIKE " & Quotes(ChangeAuditingTypeEnum.Modified.ToString & "%")
                     ElseIf (String.Compare(strTab, ChangeAuditingTypeEnum.Deleted.ToString, True, System.Globalization.CultureInfo.InvariantCulture) = 0) Then

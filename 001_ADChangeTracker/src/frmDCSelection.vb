@@ -134,7 +134,7 @@ Public Class frmDCSelection
         ' stored domain, DC, credentials and options into the controls. If the option is already
         ' checked from Load, no event fires, because those values were filled in during Load.
         If m_IsEditMode Then
-            If m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.Selection Then
+            If m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.DCNameInputOptionSelectedDC Then
                 optBindOption2.Checked = True
             Else
                 optBindOption1.Checked = True
@@ -575,11 +575,11 @@ Public Class frmDCSelection
             If optBindOption1.Checked Then 'Specify DC option
                 strDCName = Trim(txtSpecifiedDCName.Text)
                 strDomainName = String.Empty
-                m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.Specifiction
+                m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.DCNameInputOptionSpecifiedDC
             ElseIf optBindOption2.Checked Then 'Select DC option
                 strDomainName = cboDomain.Text
                 strDCName = cboDomainController.Text
-                m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.Selection
+                m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.DCNameInputOptionSelectedDC
             End If
             'If Connect as checkbox is checked then set the Username and password
             'otherwise clean the base domain object Username and password
@@ -696,7 +696,7 @@ Public Class frmDCSelection
                         Return .OverrideAffectedCredentials(m_DomainSelectionObject.AuthInfo, m_DomainSelectionObject.DCNameInputOption)
                     ' Keep loads the existing credentials into the form and returns False. The
                     ' dialog stays open showing them, and the user must press OK again.
-                    Case Pelvera.ADChangeTracker.Common.Dialogs.CredentialsOverriderType.Keep
+                    Case Pelvera.ADChangeTracker.Common.Dialogs.CredentialsOverriderType.KeepOld
                         'Continue to use old domain information and don't save new information
                         Dim strOldUserName As String = String.Empty
                         Dim strOldPassword As String = String.Empty
@@ -715,7 +715,7 @@ Public Class frmDCSelection
                             chkConnectAs.Checked = False
                         End If
                         Return False
-                    Case Pelvera.ADChangeTracker.Common.Dialogs.CredentialsOverriderType.Cancelled
+                    Case Pelvera.ADChangeTracker.Common.Dialogs.CredentialsOverriderType.Cancel
                         Return False
                     Case Else
                         Return False
@@ -844,7 +844,7 @@ Public Class frmDCSelection
         ' Errors are skipped statement by statement. If DomainSelectionObject was never set,
         ' nothing is filled in and no error is raised.
         On Error Resume Next
-        If m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.Selection Then 'Choose DC option
+        If m_DomainSelectionObject.DCNameInputOption = DomainControllerNameInputOptionEnum.DCNameInputOptionSelectedDC Then 'Choose DC option
             'Select the domain name in combo box
             If SelectItemInCombo(cboDomain, m_DomainSelectionObject.DomainName) Then
                 'If the string in the dc combo box is SELECT DC then nothing is selected

@@ -51,7 +51,7 @@ Public Class frmEventIDPicker
     End Sub
 
     Private Function FillGridInfo() As DataTable
-        Dim datadisplay As New Displaytable(_DetailsTable)
+        Dim datadisplay As New DisplayDetails(_DetailsTable)
         Return datadisplay.GetDetailsTable(Nothing)
     End Function
 

@@ -93,7 +93,7 @@ Public Class frmProfileManagerDialog
             Next
 
         Catch ex As Exception
-            WriteToLog(_MODULENAME, "ProfileManagerDialog - LoadProfiles", ex.Message, 0L, "")
+            Utilities.WriteToLog(_MODULENAME, "ProfileManagerDialog - LoadProfiles", ex.Message, 0L, "")
         Finally
             CommonFunctions.LockWindowUpdate(IntPtr.Zero)
             ProfilesListView.Refresh()
@@ -123,18 +123,18 @@ Public Class frmProfileManagerDialog
             For Each item In items
                 Try
                     'Delete the Stored Credential
-                    StoredCredential.Delete(item.Text, StoredCredentialType.Generic)
+                    StoredCredential.Delete(item.Text, StoredCredentialType.Windows)
                     ' The row is removed only after its credential is deleted, so a row whose
                     ' deletion failed stays in the list.
                     ProfilesListView.Items.Remove(item)
                 Catch ex As Exception
-                    WriteToLog(_MODULENAME, "ProfileManagerDialog -RemoveProfiles loop", ex.Message, 0L, "")
+                    Utilities.WriteToLog(_MODULENAME, "ProfileManagerDialog -RemoveProfiles loop", ex.Message, 0L, "")
                     bResult = False
                 End Try
 
             Next
         Catch ex As Exception
-            WriteToLog(_MODULENAME, "ProfileManagerDialog -Remove", ex.Message, 0L, "")
+            Utilities.WriteToLog(_MODULENAME, "ProfileManagerDialog -Remove", ex.Message, 0L, "")
             bResult = False
         Finally
             ' After any failure the list is rebuilt from the stored credentials so it shows what
@@ -151,7 +151,7 @@ Public Class frmProfileManagerDialog
         Try
             ProfilesListView.Items.Clear()
         Catch ex As Exception
-            WriteToLog(_MODULENAME, "ProfileManagerDialog - ClearList", ex.Message, 0L, "")
+            Utilities.WriteToLog(_MODULENAME, "ProfileManagerDialog - ClearList", ex.Message, 0L, "")
         End Try
     End Sub
 
@@ -173,7 +173,7 @@ Public Class frmProfileManagerDialog
         listview.HideSelection = False
         listview.FullRowSelect = True
         listview.MultiSelect = True
-        listview.SmallImageList = mdiADCTracker.imlTVIcons
+        listview.SmallImageList = mdiADCTracker.ImageList16x16
         listview.Columns.Add("", "Profile Name", 175)
         listview.Columns.Add("", "Description", 100)
         listview = Nothing
@@ -224,7 +224,7 @@ Public Class frmProfileManagerDialog
             End If
 
         Catch ex As Exception
-            WriteToLog(_MODULENAME, "GetProfilesDescriptionFromXML", ex.Message, 0L, "")
+            Utilities.WriteToLog(_MODULENAME, "GetProfilesDescriptionFromXML", ex.Message, 0L, "")
             Return Nothing
         Finally
             If Not dtProfiles Is Nothing Then

@@ -320,12 +320,12 @@ Public Class mdiADCTracker
     Private Sub TipsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TipsMenuItem.Click
         ' The tips check box is set to the opposite of blnShowTipsWindow.
         If Me.blnShowTipsWindow = False Then
-            frmTipsWindow.cmdShowTips.Checked = True
+            TipsForm.ShowTipCheckBox.Checked = True
         Else
-            frmTipsWindow.cmdShowTips.Checked = False
+            TipsForm.ShowTipCheckBox.Checked = False
         End If
-        frmTipsWindow.ShowDialog()
-        frmTipsWindow = Nothing
+        TipsForm.ShowDialog()
+        TipsForm = Nothing
     End Sub
 
     ''' <summary>

@@ -248,11 +248,11 @@ Class CleanupProcessView
                 sSQLPassword = ""
 
                 If Utilities.GetSQLServerSettingsFromXML(sSQLServer, sAuthenticationMode, sSQLUserName, sSQLPassword) Then
-                    ' A generic stored credential named after the SQL user is removed only in
-                    ' ADChangeTrackerAuthentication mode. Other modes leave credentials in place.
-                    If sAuthenticationMode = Utilities.SQLServerAuthenticationModeEnum.ADChangeTrackerAuthentication Then
-                        If StoredCredential.Exists(sSQLUserName, StoredCredentialType.Generic) Then
-                            StoredCredential.Delete(sSQLUserName, StoredCredentialType.Generic)
+                    ' The stored profile named after the SQL user is removed only in SQL Server
+                    ' authentication mode. Other modes leave credentials in place.
+                    If sAuthenticationMode = Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL Then
+                        If StoredCredential.Exists(sSQLUserName, StoredCredentialType.Windows) Then
+                            StoredCredential.Delete(sSQLUserName, StoredCredentialType.Windows)
                         End If
                     End If
                 End If
@@ -265,8 +265,8 @@ Class CleanupProcessView
                 ' trimmed before lookup.
                 If Not dtProfilesDescription Is Nothing Then
                     For iCount = 0 To dtProfilesDescription.Count - 1
-                        If StoredCredential.Exists(Trim(dtProfilesDescription.Item(iCount)("Profile Name").ToString()), StoredCredentialType.Generic) Then
-                            Pelvera.Windows.Management.StoredCredential.Delete(Trim(dtProfilesDescription.Item(iCount)("Profile Name").ToString()), StoredCredentialType.Generic)
+                        If StoredCredential.Exists(Trim(dtProfilesDescription.Item(iCount)("Profile Name").ToString()), StoredCredentialType.Windows) Then
+                            Pelvera.Windows.Management.StoredCredential.Delete(Trim(dtProfilesDescription.Item(iCount)("Profile Name").ToString()), StoredCredentialType.Windows)
                         End If
                     Next
                 End If

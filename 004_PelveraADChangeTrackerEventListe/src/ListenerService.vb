@@ -45,6 +45,14 @@ Public Class ListenerService
     End Sub
 
     ''' <summary>
+    ''' Starts listening on a worker thread, so the service control manager is answered at once.
+    ''' </summary>
+    Protected Overrides Sub OnStart(ByVal args() As String)
+        thrService = New System.Threading.Thread(AddressOf objListenerController.StartListening)
+        thrService.Start()
+    End Sub
+
+    ''' <summary>
     ''' Stop failures are logged, never thrown back to the service control manager. "Stopped
     ''' service" is logged whatever StopListening returned.
     ''' </summary>

@@ -77,7 +77,7 @@ namespace EventLogCollector
                     dBEntities1.mstrCreateQuery = "CREATE TABLE [" + dBEntities2.mstrTableName + "] (" + sb.ToString() + ")";
                     this._appLogs.WriteToLog(strClassName, strMethodName, "StoreEvents_DBAsync - Table Name: " + dBEntities2.mstrTableName + " is Created", 0, "");
 
-                    blStatus = await _objDbOperaitons.BulkCopyAsync(sqlCon, dBEntities2.mstrTableName, dt);
+                    blStatus = await _objDbOperaitons.BulkCopy_InsertAsync(sqlCon, dBEntities2.mstrTableName, dt);
                 }
             }
             catch (Exception ex)

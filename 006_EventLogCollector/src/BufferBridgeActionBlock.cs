@@ -96,7 +96,7 @@ namespace EventLogCollector
                 _bufferEventIds = new BufferBlock<ProcessQueryInfo>(new DataflowBlockOptions { BoundedCapacity = 120 });
                 _actionEventIds = new ActionBlock<ProcessQueryInfo>(async info =>
                 {
-                    await processEvtQuery.ProcessSpecificEvtQueryAsync(info);
+                    await processEvtQuery.CollEventsAsync(info);
                 }, new ExecutionDataflowBlockOptions { BoundedCapacity = 30, MaxDegreeOfParallelism = ParallelCount * 2 });
                 _bufferEventIds.LinkTo(_actionEventIds, new DataflowLinkOptions { PropagateCompletion = true });
 

@@ -101,12 +101,12 @@ namespace EventLogCollector
                 if (string.IsNullOrEmpty(strUserName))
                 {
                     GetADObjects serverObject = new GetADObjects(ADsObjectPath);
-                    objADsObject = serverObject._domainObject;
+                    objADsObject = serverObject.AD_Objects;
                 }
                 else
                 {
                     GetADObjects serverObject = new GetADObjects(ADsObjectPath, strUserName, strPassword);
-                    objADsObject = serverObject._domainObject;
+                    objADsObject = serverObject.AD_Objects;
                 }
             }
             catch (Exception ex)

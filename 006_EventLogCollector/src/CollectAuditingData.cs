@@ -40,7 +40,7 @@ namespace EventLogCollector
         Stopwatch innerStopWatch = new Stopwatch();
         #region Member Variables
         private String sqlServerName = string.Empty;
-        private SQLServerAuthenticationModeEnum authenticationMode = SQLServerAuthenticationModeEnum.SQLServerAuthentication;
+        private SQLServerAuthenticationModeEnum authenticationMode = SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL;
         private string sqlUserName = string.Empty;
         private String sqlPassWord = string.Empty;
         /// <summary>

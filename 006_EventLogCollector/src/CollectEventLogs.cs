@@ -85,12 +85,12 @@ namespace EventLogCollector
                         // Check if the Table EXISTS, Otherwise creates a new table
                         if (await _dbQueryOperations.DoesTableExistsInDatabaseAsync(tblGeneral, sqlConn) == false)
                         {
-                            await _dbQueryOperations.CreateEventsTable(tblGeneral, sqlConn);
+                            await _dbQueryOperations.CreateGeneralTableAsync(tblGeneral, sqlConn);
                         }
 
                         if (await _dbQueryOperations.DoesTableExistsInDatabaseAsync(tblADEvents, sqlConn) == false)
                         {
-                            await _dbQueryOperations.CreatADEventsTable(tblADEvents, sqlConn);
+                            await _dbQueryOperations.CreateTableAsync(tblADEvents, sqlConn);
                         }
                     }
                 }

@@ -51,7 +51,7 @@ namespace EventLogCollector
                     directorySecurity.SetSecurityDescriptorSddlForm(sidValue, AccessControlSections.Owner);
                     var sidInfo = new GetSidInfo();
                     List<AccInfo> accountInfo = new List<AccInfo>();
-                    accountInfo = await sidInfo.gy((SecurityIdentifier)directorySecurity.GetOwner(typeof(SecurityIdentifier)), hostName);
+                    accountInfo = await sidInfo.GetAccountNameFromSecurityIdentifier((SecurityIdentifier)directorySecurity.GetOwner(typeof(SecurityIdentifier)), hostName);
                     // Assumes the lookup returns at least one account; an empty result throws
                     // here.
                     ownerResult.Add(accountInfo[0].accountName);
@@ -63,7 +63,7 @@ namespace EventLogCollector
                 {
                     changeTypes.Add("Security Permissions");
                     var ruleValues = new GetAccessRuleValues();
-                    accessRules = await ruleValues.gj(sidValue, hostName);
+                    accessRules = await ruleValues.GetAccessRuleValue(sidValue, hostName);
                     // The change type is appended after the rule strings, so it is always the last
                     // element.
                     accessRules.Add(changeTypes[0]);
@@ -83,14 +83,14 @@ namespace EventLogCollector
                     var newSidInfo = new GetSidInfo();
                     string accountName = string.Empty;
                     var newAccountInfo = new List<AccInfo>();
-                    newAccountInfo = await newSidInfo.gy((SecurityIdentifier)directorySecurity.GetOwner(typeof(SecurityIdentifier)), hostName);
+                    newAccountInfo = await newSidInfo.GetAccountNameFromSecurityIdentifier((SecurityIdentifier)directorySecurity.GetOwner(typeof(SecurityIdentifier)), hostName);
                     newOwnerResult.Add(newAccountInfo[0].accountName);
                     return await Task.FromResult(newOwnerResult);
                 }
                 else //Security Permissions
                 {
                     var newRuleValues = new GetAccessRuleValues();
-                    accessRules = await newRuleValues.gj(sidValue, hostName);
+                    accessRules = await newRuleValues.GetAccessRuleValue(sidValue, hostName);
                     return await Task.FromResult(accessRules);
                 }
 
@@ -223,9 +223,9 @@ namespace EventLogCollector
                     var oldRules = new List<string>();
                     var newRules = new List<string>();
 
-                    oldRules = await ruleValues.gj(oldSid, hostName);
+                    oldRules = await ruleValues.GetAccessRuleValue(oldSid, hostName);
 
-                    newRules = await ruleValues.gj(newSid, hostName);
+                    newRules = await ruleValues.GetAccessRuleValue(newSid, hostName);
 
                     // Only the first rule string from each side is reported; an empty rule list
                     // throws here.

@@ -79,7 +79,7 @@ namespace EventLogCollector
                 {
                     identityReferenceString = sourcerule.IdentityReference.ToString();
                     GetSidInfo getSidInfo = new GetSidInfo();
-                    accInfo = await getSidInfo.DoWork(((SecurityIdentifier)sourcerule.IdentityReference), hostName);
+                    accInfo = await getSidInfo.GetAccountNameFromSecurityIdentifier(((SecurityIdentifier)sourcerule.IdentityReference), hostName);
                     // Only the first account returned by the lookup is used; an empty result list
                     // throws here.
                     name = accInfo[0].accountName; //getting account name from the list of accounts
@@ -90,7 +90,7 @@ namespace EventLogCollector
                     GetSidInfo getSidInfo = new GetSidInfo();
                     // In this branch accInfo stays an empty list, so the accInfo[0] check below
                     // throws for any identity that is not a SecurityIdentifier.
-                    string returnvalue = await getSidInfo.FromSid(sourcerule.IdentityReference.ToString(), hostName);
+                    string returnvalue = await getSidInfo.GetSidFromAccountName(sourcerule.IdentityReference.ToString(), hostName);
                     identityReferenceString = returnvalue;
                 }
                 // An unresolved account falls back first to the fixed table, then to the RID

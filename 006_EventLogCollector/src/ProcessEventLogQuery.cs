@@ -33,12 +33,12 @@ namespace EventLogCollector
 
             string sQuery = string.Empty;
 
-            CollMachineOverviewInfoAsync collMachineOverviewInfoAsync = new CollMachineOverviewInfoAsync();
+            ConstructEventLogQuery collMachineOverviewInfoAsync = new ConstructEventLogQuery();
             CollectEventLogs evtLogsCollector = new CollectEventLogs();
 
             // The date range, start and end dates and event IDs are passed through as strings,
             // unchanged from the request.
-            sQuery = await collMachineOverviewInfoAsync.GetFormattedQueryAsync(info.DateRange, info.lstEventIds, info.StartDate, info.EndDate);
+            sQuery = await collMachineOverviewInfoAsync.SecurityEventLogQueryAsync(info.DateRange, info.lstEventIds, info.StartDate, info.EndDate);
 
             EventLogQuery eventsQuery = new EventLogQuery(query.LogPathName, query.PathType, sQuery);                
 
@@ -57,7 +57,7 @@ namespace EventLogCollector
             {
                 if (eventsQuery != null)
                 {
-                    await evtLogsCollector.StoreEventLogsAsync(eventsQuery, info.DbName, info.SqlServerName, info.AuthMode, info.Username, info.Password, info.TaskInformtion);
+                    await evtLogsCollector.CollectEventLogsAsync(eventsQuery, info.DbName, info.SqlServerName, info.AuthMode, info.Username, info.Password, info.TaskInformtion);
                 }
                 else
                 {

@@ -1012,10 +1012,10 @@ Public Class CustomCSVExport
                             If grd.Columns.Count >= 1 Then
                                 If dr.Cells(colCount).Value.ToString().Contains(vbCrLf) Then
                                     Dim strval As String = String.Empty
-                                    strval = dr.Cells(colCount).Value.ToString().Replace(vbCrLf, " ")
+                                    strval = dr.Cells(colCount).Value.ToString().Replace(vbCrLf, " ").Replace(Chr(34), Chr(34) & Chr(34))
                                     line.Append(DblQuotes(strval)).Append(",")
                                 Else
-                                    line.Append(DblQuotes(dr.Cells(colCount).Value.ToString())).Append(",")
+                                    line.Append(DblQuotes(dr.Cells(colCount).Value.ToString().Replace(Chr(34), Chr(34) & Chr(34)))).Append(",")
                                 End If
                             End If
                         Next
@@ -1081,10 +1081,10 @@ Public Class CustomCSVExport
                             If grd.Columns.Count >= 1 Then
                                 If dr(colCount).ToString().Contains(vbCrLf) Then
                                     Dim strval As String = String.Empty
-                                    strval = dr(colCount).ToString().Replace(vbCrLf, " ")
+                                    strval = dr(colCount).ToString().Replace(vbCrLf, " ").Replace(Chr(34), Chr(34) & Chr(34))
                                     line.Append(DblQuotes(strval)).Append(",")
                                 Else
-                                    line.Append(DblQuotes(dr(colCount).ToString())).Append(",")
+                                    line.Append(DblQuotes(dr(colCount).ToString().Replace(Chr(34), Chr(34) & Chr(34)))).Append(",")
                                 End If
                             End If
                         Next

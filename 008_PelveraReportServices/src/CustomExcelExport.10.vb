@@ -310,7 +310,7 @@ Partial Public Class CustomExcelExport
                             ExcelReportwriter.WriteEndElement()
                             ExcelReportwriter.WriteEndElement()
                             ExcelReportwriter.Close()
-                            SetPageSetupProperties()
+                            InsertNewSheetAndUpdateSheetsIndex()
                             worksheetPartItem = Items(CInt(StartIndex))
                             ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
                             ExcelReportwriter.WriteStartElement(New Worksheet())

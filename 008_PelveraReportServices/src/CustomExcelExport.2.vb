@@ -353,7 +353,7 @@ Partial Public Class CustomExcelExport
                         ExcelReportwriter.WriteEndElement()
                         ExcelReportwriter.WriteEndElement()
                         ExcelReportwriter.Close()
-                        CloseExcel()
+                        InsertNewSheetAndUpdateSheetsIndex()
                         worksheetPartItem = Items(StartIndex)
                         ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
                         ExcelReportwriter.WriteStartElement(New Worksheet())

@@ -320,7 +320,7 @@ Partial Public Class CustomExcelExport
                         ExcelReportwriter.WriteEndElement()
                         ExcelReportwriter.Close()
 
-                        Ini_workSheet()
+                        InsertNewSheetAndUpdateSheetsIndex()
 
                         worksheetPartItem = Items(CInt(StartIndex))
                         ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)

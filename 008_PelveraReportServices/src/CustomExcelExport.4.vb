@@ -364,7 +364,7 @@ Partial Public Class CustomExcelExport
                         ExcelReportwriter.WriteEndElement()
                         ExcelReportwriter.Close()
 
-                        CloseWorksheet()
+                        InsertNewSheetAndUpdateSheetsIndex()
 
                         worksheetPartItem = Items(CInt(StartIndex))
                         ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)

@@ -333,7 +333,7 @@ Partial Public Class CustomExcelExport
                         ExcelReportwriter.WriteEndElement()
                         ExcelReportwriter.WriteEndElement()
                         ExcelReportwriter.Close()
-                        Closecontent()
+                        InsertNewSheetAndUpdateSheetsIndex()
 
                         worksheetPartItem = Items(CInt(StartIndex))
                         ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)

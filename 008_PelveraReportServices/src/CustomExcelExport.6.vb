@@ -312,7 +312,7 @@ Or IsListContaningselectedAccounts(dataReader.Item(header).ToString, AccounttoHi
                         ExcelReportwriter.Close()
 
                         'Create WorkSheet
-                        CreateWorkSheetPart()
+                        InsertNewSheetAndUpdateSheetsIndex()
                         worksheetPartItem = Items.Item(StartIndex)
                         ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
                         ExcelReportwriter.WriteStartElement(New Worksheet())

@@ -275,7 +275,7 @@ Partial Public Class CustomExcelExport
                                 ExcelReportwriter.WriteEndElement()
                                 ExcelReportwriter.WriteEndElement()
                                 ExcelReportwriter.Close()
-                                Insert_Column_Name()
+                                InsertNewSheetAndUpdateSheetsIndex()
                                 worksheetPartItem = Items.Item(StartIndex)
                                 ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
                                 ExcelReportwriter.WriteStartElement(New Worksheet())

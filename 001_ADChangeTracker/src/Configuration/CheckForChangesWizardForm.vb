@@ -146,7 +146,7 @@ Friend Class CheckForChangesWizardForm
                     _objExportRow.Item("Page Raw Kind") = .PagesSetupInfo._paperSize.RawKind.ToString
                     _objExportRow.Item("Page Height") = .PagesSetupInfo._paperSize.Height.ToString
                     _objExportRow.Item("Page Width") = .PagesSetupInfo._paperSize.Width.ToString
-                    _objExportRow.Item("Paper Source Name") = .PagesSetupInfo._paperSize.Width.ToString
+                    _objExportRow.Item("Paper Source Name") = .PagesSetupInfo._paperSourceName
                 Else
                     _objExportRow.Item("IsLandscape Mode") = False
                     _objExportRow.Item("Page Left Margin") = ""
@@ -204,14 +204,14 @@ Friend Class CheckForChangesWizardForm
             Dim _blnTaskSavedStatus As Boolean
 
             With _CheckForChangesSettings
-                My.Forms.mdiADCTracker.StatusStripLabel.Text = "Saving configuration settings..."
-                My.Forms.mdiADCTracker.StatusStripLabel.Text = "Storing SMTP Server settings. Please wait..."
+                My.Forms.mdiADCTracker.StatusbarProgressLabel.Text = "Saving configuration settings..."
+                My.Forms.mdiADCTracker.StatusbarProgressLabel.Text = "Storing SMTP Server settings. Please wait..."
                 If Not String.IsNullOrEmpty(.SMTPServerName) Then
                     If Not SettingsXmlWriter.WriteSMTPServerSettingstoXML(.SMTPServerName, .EmailFromAddress) Then
                         _blnErrorUpdateStatus = True
                     End If
                 End If
-                My.Forms.mdiADCTracker.StatusStripLabel.Text = "Storing SQL Server settings. Please wait..."
+                My.Forms.mdiADCTracker.StatusbarProgressLabel.Text = "Storing SQL Server settings. Please wait..."
 
                 ' Export options are saved even if the SMTP write failed. Both failures lead to
                 ' the same single error message.

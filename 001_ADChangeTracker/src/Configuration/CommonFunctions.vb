@@ -1299,10 +1299,10 @@ L1:
                     ReportName = ReportName.Replace("=", "-")
 
                     eStatus = EMailDialog.ShowEmailDialog(ReportDataTable)
-                    If eStatus = Pelvera.DirectoryServices.EMailStaus.Failure Then
+                    If eStatus = Pelvera.DirectoryServices.EMailStaus.MailDeliveryFailed Then
                         WriteToLog(MODULE_NAME, "ShowEmailDialog", "Error occured while sending mail" & IIf(String.IsNullOrEmpty(strToAddress), ".", " to " & strToAddress & "."), 0, "")
 
-                    ElseIf eStatus = Pelvera.DirectoryServices.EMailStaus.Success Then
+                    ElseIf eStatus = Pelvera.DirectoryServices.EMailStaus.MailDeliveredSuccessfully Then
                         ' Settings are written back only when the user changed the SMTP server or
                         ' From address, compared without case.
                         If String.Compare(EMailDialog.SMTPServerName, strSMTPServer, True, System.Globalization.CultureInfo.InvariantCulture) <> 0 OrElse _
@@ -1865,8 +1865,8 @@ L1:
                             ' deleted before the profile is added again with the real password
                             ' from the Tag. A blank description entry is then appended.
                             If IsProfileStorageMode = True AndAlso Not String.IsNullOrEmpty(.Rows(i).Cells(4).Value) Then
-                                If Pelvera.Windows.Management.StoredCredential.Exists(.Rows(i).Cells(3).Value, Pelvera.Windows.Management.StoredCredentialType.DomainSpecific) = True Then
-                                    Pelvera.Windows.Management.StoredCredential.Delete(.Rows(i).Cells(3).Value, Pelvera.Windows.Management.StoredCredentialType.DomainSpecific)
+                                If Pelvera.Windows.Management.StoredCredential.Exists(.Rows(i).Cells(3).Value, Pelvera.Windows.Management.StoredCredentialType.Windows) = True Then
+                                    Pelvera.Windows.Management.StoredCredential.Delete(.Rows(i).Cells(3).Value, Pelvera.Windows.Management.StoredCredentialType.Windows)
                                 End If
                                 If AddProfile(.Rows(i).Cells(3).Value, .Rows(i).Cells(4).Tag) = True Then
                                     SaveProfileDescriptionSettings(.Rows(i).Cells(3).Value, "")

@@ -98,7 +98,7 @@ Partial Friend Class ConfigurationSettingsForm
                             Me.NameTextBox.Text = serverName
                             ' SQL Server authentication maps to PrimaryRadioButton, and every
                             ' other mode maps to SecondaryRadioButton.
-                            If authmode = SQLServerAuthenticationModeEnum.SQLServerAuthentication Then
+                            If authmode = SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL Then
                                 Me.PrimaryRadioButton.Checked = True
                                 Me.ServerComboBox.Text = userName
                                 Me.PasswordValue.Text = pwd

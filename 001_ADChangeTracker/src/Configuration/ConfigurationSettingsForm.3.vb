@@ -546,7 +546,7 @@ Namespace Configuration
         End Sub
 
         '' Add New Object to the list
-        Private Sub OnAddTypedObjectClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddObj.Click
+        Private Sub OnAddTypedObjectClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
             '' will add new object class into the lvwSelectedObjects
             Dim lstViewitm As ListViewItem = Nothing
             Dim strObjName As String

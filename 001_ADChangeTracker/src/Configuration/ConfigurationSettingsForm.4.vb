@@ -161,7 +161,7 @@ Partial Class ConfigurationSettingsForm
         End Try
     End Function
 
-    Private Sub ShowNoDomainControllerWarning(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingsTabControl.SelectedIndexChanged
+    Private Sub ShowNoDomainControllerWarning(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DetailTabs.SelectedIndexChanged
         ' The warning appears only when the object tree has no DC nodes at all.
         If ActiveObjectsControl Is Me.tvwAllObject AndAlso Me.tvwAllObject.Nodes.Count = 0 Then
             MessageBox.Show("No Domain Controller is available. You can add a DC in 'Domain Settings'.", "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -493,7 +493,7 @@ Partial Class ConfigurationSettingsForm
         _isRetryVisible = blnAddProperty
     End Sub
 
-    Private Sub OnContextMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
+    Private Sub OnContextMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TreeContextMenu.Opening
         If Not _contextMenuAllowed Then
             e.Cancel = True
             Exit Sub
@@ -629,7 +629,7 @@ Partial Class ConfigurationSettingsForm
         ' IIf returns Object, so CType is needed under Option Strict. A checked
         ' SecondaryRadioButton stores Windows authentication, and otherwise SQL Server
         ' authentication. Only the ServerComboBox text is trimmed.
-        SettingsXmlWriter.WriteSQLServerSettingstoXML(NameTextBox.Text, CType(IIf(SecondaryRadioButton.Checked, Utilities.SQLServerAuthenticationModeEnum.WindowsAuthentication, Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthentication), Utilities.SQLServerAuthenticationModeEnum), Trim(ServerComboBox.Text), PasswordValue.Text)
+        SettingsXmlWriter.WriteSQLServerSettingstoXML(NameTextBox.Text, CType(IIf(SecondaryRadioButton.Checked, Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeWindows, Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL), Utilities.SQLServerAuthenticationModeEnum), Trim(ServerComboBox.Text), PasswordValue.Text)
     End Sub
 
     Private Sub ReportDomainSaving()

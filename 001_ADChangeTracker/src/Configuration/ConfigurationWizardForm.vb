@@ -15,7 +15,7 @@ Friend Class ConfigurationWizardForm
             Me.Text = "ADChangeTracker " & "Startup"
             ' The navigator gets the same settings object that SaveConfigurationSettings later
             ' writes out.
-            _navigator = New WizardNavigator(Me.ContainerPanel, _ConfigurationSettings)
+            _navigator = New ConfigurationWizardNavigator(Me.ContainerPanel, _ConfigurationSettings)
             _navigator.StartNavigation()
         Catch ex As Exception
             Utilities.WriteToLog("CleanupUninstallWizard", "OnLoad", ex.Message, 0L, "")
@@ -117,7 +117,7 @@ Friend Class ConfigurationWizardForm
                 Me.objProcessStatus.MarqueeStyle = True
                 ' Invoke runs the status update on the form's thread, whatever thread raises
                 ' ProcessStart.
-                Me.Invoke(New ProcessStatusCallback(AddressOf SetConfigStatus_Saving))
+                Me.Invoke(New Pelvera.Windows.Application.UI.ProcessStatusCallback(AddressOf SetConfigStatus_Saving))
                 SavedConfigSettings = SaveConfigurationSettings()
 
         End Select
@@ -132,10 +132,10 @@ Friend Class ConfigurationWizardForm
         Try
             Dim objGlobalConfigSettings As ReporterSettings = Me._ConfigurationSettings
 
-            Me.Invoke(New ProcessStatusCallback(AddressOf SetConfigStatus_InitialStatus))
+            Me.Invoke(New Pelvera.Windows.Application.UI.ProcessStatusCallback(AddressOf SetConfigStatus_InitialStatus))
 
             If SettingsXmlWriter.WriteDomainServerSettingstoXML(objGlobalConfigSettings.mConectionManagerGrid) Then
-                Me.Invoke(New ProcessStatusCallback(AddressOf StartStoringSQLServerSettings))
+                Me.Invoke(New Pelvera.Windows.Application.UI.ProcessStatusCallback(AddressOf StartStoringSQLServerSettings))
 
                 If SettingsXmlWriter.WriteSQLServerSettingstoXML(objGlobalConfigSettings.SQLServerName, objGlobalConfigSettings.AuthenticationMode, objGlobalConfigSettings.SQLUserName, objGlobalConfigSettings.SQLPassword) Then
                     SaveConfigurationSettings = True

@@ -91,26 +91,26 @@ Partial Friend Class DeliverySelectionView
 
                     '  Added 1.8buildp2 for page setup info
                     If Not String.IsNullOrEmpty(rows(idx).Item("Page Height")) Then
-                        .PagesSetupInfo.fblnIsLandScape = rows(idx).Item("IsLandscape Mode")
-                        .PagesSetupInfo.fPageMargins = _
+                        .PagesSetupInfo._isLandscape = rows(idx).Item("IsLandscape Mode")
+                        .PagesSetupInfo._margins = _
                             New Printing.Margins(rows(idx).Item("Page Left Margin"),
                                                  rows(idx).Item("Page Right Margin"),
                                                  rows(idx).Item("Page Top Margin"),
                                                  rows(idx).Item("Page Bottom Margin"))
 
-                        ' A non-Nothing fUserPageSize is the signal cmdPageSetup_Click uses to
+                        ' A non-Nothing _paperSize is the signal cmdPageSetup_Click uses to
                         ' apply the saved page settings to the dialog.
-                        .PagesSetupInfo.fUserPageSize = New Printing.PaperSize
-                        .PagesSetupInfo.fUserPageSize.RawKind =
+                        .PagesSetupInfo._paperSize = New Printing.PaperSize
+                        .PagesSetupInfo._paperSize.RawKind =
                                      rows(idx).Item("Page Raw Kind")
-                        .PagesSetupInfo.fUserPageSize.Width =
+                        .PagesSetupInfo._paperSize.Width =
                                      rows(idx).Item("Page Width")
-                        .PagesSetupInfo.fUserPageSize.Height =
+                        .PagesSetupInfo._paperSize.Height =
                                      rows(idx).Item("Page Height")
-                        .PagesSetupInfo.fUserPageSize.Height =
+                        .PagesSetupInfo._paperSize.Height =
                                      rows(idx).Item("Page Height")
 
-                        .PagesSetupInfo.fstrPaperSource =
+                        .PagesSetupInfo._paperSourceName =
                                      rows(idx).Item("Paper Source Name")
 
                     End If
@@ -419,26 +419,26 @@ Partial Friend Class DeliverySelectionView
             dlgPageSetup.AllowPrinter = False
 
             With _CheckForChangesSettings
-                If .PagesSetupInfo.fUserPageSize IsNot Nothing Then
+                If .PagesSetupInfo._paperSize IsNot Nothing Then
                     dlgPageSetup.PageSettings.Margins =
-                        .PagesSetupInfo.fPageMargins
+                        .PagesSetupInfo._margins
                     dlgPageSetup.PageSettings.Landscape =
-                        .PagesSetupInfo.fblnIsLandScape
+                        .PagesSetupInfo._isLandscape
                     dlgPageSetup.PageSettings.PaperSize =
-                        .PagesSetupInfo.fUserPageSize
+                        .PagesSetupInfo._paperSize
 
                     dlgPageSetup.PageSettings.PaperSource.SourceName =
-                        .PagesSetupInfo.fstrPaperSource
+                        .PagesSetupInfo._paperSourceName
                 End If
             End With
             objResult = dlgPageSetup.ShowDialog
 
             If objResult = DialogResult.OK Then
                 With _CheckForChangesSettings
-                    .PagesSetupInfo.fblnIsLandScape = dlgPageSetup.PageSettings.Landscape
-                    .PagesSetupInfo.fPageMargins = dlgPageSetup.PageSettings.Margins
-                    .PagesSetupInfo.fUserPageSize = dlgPageSetup.PageSettings.PaperSize
-                    .PagesSetupInfo.fstrPaperSource = dlgPageSetup.PageSettings.PaperSource.SourceName
+                    .PagesSetupInfo._isLandscape = dlgPageSetup.PageSettings.Landscape
+                    .PagesSetupInfo._margins = dlgPageSetup.PageSettings.Margins
+                    .PagesSetupInfo._paperSize = dlgPageSetup.PageSettings.PaperSize
+                    .PagesSetupInfo._paperSourceName = dlgPageSetup.PageSettings.PaperSource.SourceName
                 End With
             End If
 
@@ -552,6 +552,16 @@ Partial Friend Class DeliverySelectionView
                 .EMailToAddress = String.Empty
             End If
         End With
+    End Sub
+
+    ''' <summary>Check Names: resolves the names typed in the To box to e-mail addresses from the directory.</summary>
+    Private Sub CheckNameButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim strToAddress As String = ""
+        If CommonFunctions.GetAndValidateEmailAddress(txtToAddress, strToAddress) Then
+            txtToAddress.Text = strToAddress
+        Else
+            ShowBaloonTip("Enter a valid To address in someone@example.com format.", txtToAddress, "E-mail Validation", ToolTipIcon.Info)
+        End If
     End Sub
 
 End Class

@@ -75,7 +75,7 @@ Friend Class SqlSettingsView
 				ServerNameTextBox.Text = serverName
 				' Saved user name and password are applied only for SQL authentication; in Windows
 				' mode the profile's password stays in the box but is never saved.
-				If authenticationMode = SQLServerAuthenticationModeEnum.AuthenticationSQL Then
+				If authenticationMode = SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL Then
 					SqlAuthenticationRadio.Checked = True
 					Me.UserNameComboBox.Text = username
 					PasswordValue.Text = password
@@ -158,7 +158,7 @@ Friend Class SqlSettingsView
 			If IsValidSQLServer() Then
 				With _ConfigurationSettings
 					.SQLServerName = ServerNameTextBox.Text
-					.AuthenticationMode = IIf(WindowsAuthenticationRadio.Checked, SQLServerAuthenticationModeEnum.AuthenticationWindow, SQLServerAuthenticationModeEnum.AuthenticationSQL)
+					.AuthenticationMode = IIf(WindowsAuthenticationRadio.Checked, SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeWindows, SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL)
 					If Not WindowsAuthenticationRadio.Checked Then
 						.SQLUserName = Trim(UserNameComboBox.Text)
 						.SQLPassword = PasswordValue.Text

@@ -51,7 +51,7 @@ Friend Class SearchEventsForm
         ' This constructor puts the form in cleanup mode. Generate becomes Cleanup and template
         ' save and remove are hidden.
         Me.DescriptionLabel.Text = strLabelText
-        Me.InfoPictureBox.Image = My.Forms.frmTaskManager.picTaskHistory.Image
+        Me.InfoPictureBox.Image = My.Forms.frmTaskManager.IconPictureBox.Image
 
 
         'KB#ADCT-1900-Disable the unnecessary Controls
@@ -606,7 +606,7 @@ Friend Class SearchEventsForm
             Cursor = Cursors.WaitCursor
             m_SearchTemplateObject = New ReportCriteria
 
-            My.Forms.mdiADCTracker.StatusInfoLabel.Text = "Saving Search Events settings..."
+            My.Forms.mdiADCTracker.StatusbarProgressLabel.Text = "Saving Search Events settings..."
 
             With m_SearchTemplateObject
                 If AllDatesRadioButton.Checked = "True" Then

@@ -61,14 +61,14 @@ Friend Class SettingsXmlWriter
             TimeBasedAlertSettingsRow = SQLServerSettingsTable.NewRow()
 
             TimeBasedAlertSettingsRow("SQL Server Name") = SQLServerName 'do not localize
-            If AuthenticationMode = SQLServerAuthenticationModeEnum.SQLServerAuthentication Then
+            If AuthenticationMode = SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL Then
                 ' Mode codes stored in the file: 1 is SQL Server authentication, 0 is Windows
                 ' authentication, -1 is any other value.
                 TimeBasedAlertSettingsRow("Authentication Mode") = 1 'do not localize
-                ' A generic stored credential under the same user name is removed before the
+                ' A stored profile credential under the same user name is removed before the
                 ' profile is added.
-                If Pelvera.Windows.Management.StoredCredential.Exists(UserName, Pelvera.Windows.Management.StoredCredentialType.Generic) Then
-                    Pelvera.Windows.Management.StoredCredential.Delete(UserName, Pelvera.Windows.Management.StoredCredentialType.Generic)
+                If Pelvera.Windows.Management.StoredCredential.Exists(UserName, Pelvera.Windows.Management.StoredCredentialType.Windows) Then
+                    Pelvera.Windows.Management.StoredCredential.Delete(UserName, Pelvera.Windows.Management.StoredCredentialType.Windows)
                 End If
                 ' If the profile cannot be added, this is only logged. The settings are still
                 ' written and the function still reports success.
@@ -79,7 +79,7 @@ Friend Class SettingsXmlWriter
                 End If
 
 
-            ElseIf AuthenticationMode = SQLServerAuthenticationModeEnum.WindowsAuthentication Then
+            ElseIf AuthenticationMode = SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeWindows Then
                 TimeBasedAlertSettingsRow("Authentication Mode") = 0 'do not localize
             Else
                 TimeBasedAlertSettingsRow("Authentication Mode") = -1 'do not localize

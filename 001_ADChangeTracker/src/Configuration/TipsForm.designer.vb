@@ -1,6 +1,6 @@
 Namespace Configuration
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Friend Class TipsForm
+Partial Friend Class TipsForm
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.

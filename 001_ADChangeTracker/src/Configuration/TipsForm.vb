@@ -1,7 +1,7 @@
 Imports Pelvera.ADChangeTracker.Common
 
 Namespace Configuration
-Friend Class TipsForm
+Partial Friend Class TipsForm
     Public blnFormActivated As Boolean
     Public linklabel As LinkLabel
 

@@ -47,7 +47,7 @@ Public Class ProfileDialog
 
             Try
                 ' A duplicate name leaves the dialog open, so the user can edit and retry.
-                If StoredCredential.Exists(Me._userName, StoredCredentialType.DomainPassword) Then
+                If StoredCredential.Exists(Me._userName, StoredCredentialType.Windows) Then
                     MessageBox.Show("'" + Me._userName + "' already exists", "New Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
                     If ProfileManagerBase.AddProfile(Me._userName, Me._password) Then

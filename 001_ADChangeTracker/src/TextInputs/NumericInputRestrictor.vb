@@ -7,5 +7,7 @@ Interface NumericInputRestrictor
     ''' </summary>
     Sub RestrictNonNumberedInput()
 
+    WriteOnly Property IsRestrictZero() As Boolean
+
 End Interface
 End Namespace

@@ -19,7 +19,7 @@ Friend Class NumericTextBoxFilter
     ''' <summary>
     ''' When True, a comma is rejected anywhere, and so is a "0" typed into an empty box.
     ''' </summary>
-    Public WriteOnly Property IsRestrictZero() As Boolean
+    Public WriteOnly Property IsRestrictZero() As Boolean Implements NumericInputRestrictor.IsRestrictZero
         Set(ByVal value As Boolean)
             AllowZero = value
         End Set

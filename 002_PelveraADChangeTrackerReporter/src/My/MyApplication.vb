@@ -56,6 +56,24 @@ Namespace My
       End If
     End Sub
 
+    ''' <summary>
+    ''' The licence check of a scheduled run: reads the licence component as Product.ShowAboutScreenFromLicenseComponent
+    ''' does, without its about screen. False when the component reports no licence (EvalTypeEnum.Expired).
+    ''' </summary>
+    Private Function CheckEval() As Boolean
+      Dim objLicense As New Pelvera.Windows.Management.LicensingComponent()
+      Dim iEvaltype As Integer = objLicense.LicenseManagerInitialisation(Product.PRODUCTSHORTNAME, Product.PRODUCTSHORTVERSION, 1)
+      If iEvaltype <> 0 Then Product.IsEvalVersion = Not (iEvaltype >= 2 And iEvaltype <= 5)
+      Product.giEvalFlag = CType(iEvaltype, Short)
+      gIsEvalPeriodExpired = objLicense.LicenseVerificationCheck()
+      Product.LicenseType = objLicense.GetLicenseType()
+      Product.LicenseDisplayName = objLicense.GetDisplayName()
+      blnIsEvalVersion = Product.IsEvalVersion
+      gblnEvalPeriodExpired = gIsEvalPeriodExpired
+      gblnFullVersion = Not Product.IsEvalVersion
+      Return iEvaltype <> Product.EvalTypeEnum.Expired
+    End Function
+
   End Class
 
 End Namespace

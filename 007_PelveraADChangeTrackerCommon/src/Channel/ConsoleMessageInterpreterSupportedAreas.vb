@@ -9,5 +9,8 @@ Public Enum ConsoleMessageInterpreterSupportedAreas
     ServiceOperations = 1
 
     ServiceInstallations = 2
+    Service = ServiceOperations
+    WindowsService = ServiceOperations
+    Product = ServiceInstallations
 End Enum
 End Namespace

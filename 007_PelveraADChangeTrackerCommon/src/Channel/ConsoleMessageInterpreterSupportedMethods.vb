@@ -28,5 +28,12 @@ Public Enum ConsoleMessageInterpreterSupportedMethods
     ''' Afford to repair listener
     ''' </summary>
     Repair = 5
+    CustomCommand = ExecuteCustomCommand
+    InstallService = Install
+    UnInstallService = UnInstall
+    RepairService = Repair
+    Start = 6
+    [Stop] = 7
+    Shutdown = 8
 End Enum
 End Namespace

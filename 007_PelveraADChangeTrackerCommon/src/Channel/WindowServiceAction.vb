@@ -8,5 +8,10 @@ Public Enum WindowServiceAction
     PauseService = 3
     ResumeService = 4
     RestartService = 5
+    Start = StartService
+    [Stop] = StopService
+    Pause = PauseService
+    [Resume] = ResumeService
+    Restart = RestartService
 End Enum
 End Namespace

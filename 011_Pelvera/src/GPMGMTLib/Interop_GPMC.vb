@@ -36,7 +36,7 @@ Public Interface IGPMBackup
     <System.Runtime.InteropServices.DispId(4)> ReadOnly Property GPODisplayName() As String
 
     ' Methods 
-    <System.Runtime.InteropServices.DispId(9)> Function GenerateReport(<[In]()> ByVal GPMReportType As GPMReportType, <[In](), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct)> ByRef pvarGPMProgress As Object, <System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct), System.Runtime.InteropServices.Out()> ByRef pvarGPMCancel As Object) As <System.Runtime.InteropServices.MarshalAs(UnmanagedType.Interface)> GPMResult
+    <System.Runtime.InteropServices.DispId(9)> Function GenerateReport(<[In]()> ByVal GPMReportType As GPMReportType, <[In](), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct)> Optional ByRef pvarGPMProgress As Object = Nothing, <System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct), System.Runtime.InteropServices.Out()> Optional ByRef pvarGPMCancel As Object = Nothing) As <System.Runtime.InteropServices.MarshalAs(UnmanagedType.Interface)> GPMResult
 End Interface
 
 End Namespace
@@ -57,12 +57,12 @@ Public Interface IGPMGPO
     <System.Runtime.InteropServices.DispId(7)> ReadOnly Property ModificationTime() As Date
 
     ' Methods 
-    <System.Runtime.InteropServices.DispId(21)> Function Backup(<[In]()> <System.Runtime.InteropServices.MarshalAs(UnmanagedType.BStr)> ByVal bstrBackupDir As String, <[In]()> <System.Runtime.InteropServices.MarshalAs(UnmanagedType.BStr)> ByVal bstrComment As String, <[In](), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct)> ByRef pvarGPMProgress As Object, <System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct), System.Runtime.InteropServices.Out()> ByRef pvarGPMCancel As Object) As <System.Runtime.InteropServices.MarshalAs(UnmanagedType.Interface)> GPMResult
+    <System.Runtime.InteropServices.DispId(21)> Function Backup(<[In]()> <System.Runtime.InteropServices.MarshalAs(UnmanagedType.BStr)> ByVal bstrBackupDir As String, <[In]()> <System.Runtime.InteropServices.MarshalAs(UnmanagedType.BStr)> ByVal bstrComment As String, <[In](), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct)> Optional ByRef pvarGPMProgress As Object = Nothing, <System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct), System.Runtime.InteropServices.Out()> Optional ByRef pvarGPMCancel As Object = Nothing) As <System.Runtime.InteropServices.MarshalAs(UnmanagedType.Interface)> GPMResult
 
     ''' <summary>
     ''' The progress argument is optional and the cancel argument is output-only, so callers may
     ''' pass Nothing for both.
     ''' </summary>
-    <System.Runtime.InteropServices.DispId(23)> Function GenerateReport(<[In]()> ByVal GPMReportType As GPMReportType, <[In](), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct)> ByRef pvarGPMProgress As Object, <System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct), System.Runtime.InteropServices.Out()> ByRef pvarGPMCancel As Object) As <System.Runtime.InteropServices.MarshalAs(UnmanagedType.Interface)> GPMResult
+    <System.Runtime.InteropServices.DispId(23)> Function GenerateReport(<[In]()> ByVal GPMReportType As GPMReportType, <[In](), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct)> Optional ByRef pvarGPMProgress As Object = Nothing, <System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(UnmanagedType.Struct), System.Runtime.InteropServices.Out()> Optional ByRef pvarGPMCancel As Object = Nothing) As <System.Runtime.InteropServices.MarshalAs(UnmanagedType.Interface)> GPMResult
 End Interface
 End Namespace

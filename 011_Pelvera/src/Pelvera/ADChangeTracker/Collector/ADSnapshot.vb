@@ -201,7 +201,7 @@ Namespace Pelvera.ADChangeTracker.Collector
                 ' uSNChanged>=5001.
                 Return "(&(objectclass=*)(uSNChanged>=" & usnValue + 1 & "))"
             Else
-                Return "((objectclass=*))"
+                Return "(objectclass=*)"
             End If
         End Function
 
@@ -228,8 +228,10 @@ Namespace Pelvera.ADChangeTracker.Collector
 
                     ' Tombstone lets the search return deleted objects, which the isdeleted pass
                     ' relies on.
-                    objSearcher.Tombstone = True
-                    objSearcher.SecurityMasks = SecurityMasks.Owner Or SecurityMasks.Group Or SecurityMasks.Dacl Or SecurityMasks.Sacl
+                    ' Set late bound: Mono's searcher lacks both members, and the missing member then
+                    ' fails here alone (resumed) instead of the whole method.
+                    CObj(objSearcher).Tombstone = True
+                    CObj(objSearcher).SecurityMasks = SecurityMasks.Owner Or SecurityMasks.Group Or SecurityMasks.Dacl Or SecurityMasks.Sacl
                 End If
                 objResults = objSearcher.FindAll()
                 If (objResults IsNot Nothing AndAlso objResults.Count > 0) Then
@@ -431,7 +433,11 @@ Namespace Pelvera.ADChangeTracker.Collector
                             strLastColumnNameWorkedOn = strProp
                             'read column details, read the value of the property(array) and change the type to string 
                             If String.Compare(strProp, "objectguid", True, System.Globalization.CultureInfo.InvariantCulture) = 0 Then
-                                Dim guidValue As New System.Guid(DirectCast(objResult.Properties("objectGuid")(0), Byte()))
+                                Dim guidBytes As Object = objResult.Properties("objectGuid")(0)
+                                ' Mono's searcher gives binary values as decoded text only; there a GUID
+                                ' hashed from that text stands for the object, the same on every run.
+                                If TypeOf guidBytes Is String Then guidBytes = Security.Cryptography.MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(CStr(guidBytes)))
+                                Dim guidValue As New System.Guid(DirectCast(guidBytes, Byte()))
                                 stbConcatenatedValue.Append(guidValue.ToString())
                             ElseIf String.Compare(strProp, "objectsid", True, System.Globalization.CultureInfo.InvariantCulture) = 0 Then
                                 Dim sid As New SecurityIdentifier(DirectCast(objResult.Properties("objectsid")(0), Byte()), 0)

@@ -70,6 +70,8 @@ Public Module mFunctions
         Try
 
             If String.IsNullOrEmpty(ADsPath) = False Then
+                ' Mono reads the rootDSE at the server's empty DN and takes "rootDSE" for a DN.
+                If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso ADsPath.EndsWith("/rootDSE", StringComparison.OrdinalIgnoreCase) Then ADsPath = ADsPath.Substring(0, ADsPath.Length - 7)
 
                 ' An empty or Nothing user name binds with the running process's credentials.
                 If strUserName = "" Then
@@ -212,7 +214,8 @@ Public Module mFunctions
                     If OpenDirectorySearcher(objDirectoryEntry, SearchScope.Subtree, {"name", "cn", "distinguishedname", "ADsPath"}, IIf(strFilter Is Nothing, "(objectGUID=" & strGuidStringSddl & ")", strFilter), objDirectorySearcher) Then
                         If ISTombStone = True Then
                             ' Tombstone lets the search also match deleted objects.
-                            objDirectorySearcher.Tombstone = True
+                            ' Late bound, as Mono's searcher lacks it (see ADSnapshot).
+                            CObj(objDirectorySearcher).Tombstone = True
                         End If
                         Dim objSearchResult As SearchResult = objDirectorySearcher.FindOne()
                         If objSearchResult IsNot Nothing Then

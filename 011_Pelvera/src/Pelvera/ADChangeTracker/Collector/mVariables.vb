@@ -83,6 +83,7 @@ Public Module mVariables
     Public Enum GPOActionToPerform
         BackupGPO = 1
         CompareGPO = 2
+        ExportGPO = CompareGPO
     End Enum
 
     ''' <summary>

@@ -17,7 +17,7 @@ Namespace Pelvera.ADChangeTracker.Manager
 ''' evaluator process.
 ''' </summary>
 Public Class Audit
-    Inherits IADCConnection
+    Inherits ADCConnection
     Implements IEventLogListener, IWindowsServiceManager
 
     Private Const MODULE_NAME As String = "Manager.Audit"
@@ -1600,7 +1600,7 @@ Public Class Audit
 
         Try
 
-            Dim ci As New ConsoleMessageInterpreter(area, subject, method, methodParameters)
+            Dim ci As New TWKZN.WindowsServiceMessageInterpreter(area, subject, method, methodParameters)
             Dim appStarsMsg As String = ci.Interpret()
 
             appProcess = New Process()

@@ -3,7 +3,7 @@ Imports Pelvera.ADChangeTracker.Common.Channel.Enumerations
 
 Namespace Pelvera.ADChangeTracker.Manager
 Public MustInherit Class DetailsAsTable
-    Implements g
+    Implements IDetailsProvider
 
 #Region " Members "
 
@@ -13,7 +13,7 @@ Public MustInherit Class DetailsAsTable
 
 #Region " Functions "
 
-    Public MustOverride Function GetDetailsTable(Optional ByVal ArgParams As Object = Nothing) As DataTable Implements g.GetDetailsTable
+    Public MustOverride Function GetDetailsTable(Optional ByVal ArgParams As Object = Nothing) As DataTable Implements IDetailsProvider.GetDetailsTable
 
 #End Region ' Functions
 

@@ -11,7 +11,7 @@ Namespace Pelvera.ADChangeTracker.Manager
     ''' <remarks>Implements MustInherit Class DetailsForGridView</remarks>
 
     Public MustInherit Class DetailsforGridview
-        Implements TWKZN.sDYzC
+        Implements TWKZN.IDetailsSource
 
 #Region "Variable Declaration"
 
@@ -28,7 +28,7 @@ Namespace Pelvera.ADChangeTracker.Manager
         ''' Returns Details as DataTable
         ''' </summary>
         ''' <remarks>Implements MustInherit Method to Return Details as DataTable</remarks>
-        Public MustOverride Function GetDetailsTable(Optional ByVal ArgParams As Object = Nothing) As System.Data.DataTable Implements TWKZN.sDYzC.GetDetailsTable
+        Public MustOverride Function GetDetailsTable(Optional ByVal ArgParams As Object = Nothing) As System.Data.DataTable Implements TWKZN.IDetailsSource.GetDetailsTable
 
 #End Region
 

@@ -3,7 +3,7 @@ Imports Pelvera.ADChangeTracker.Common.Channel
 Namespace Pelvera.ADChangeTracker.Manager
 #Region " Class :  DisplayDetails "
     Public Class DisplayDetails
-        Inherits DetailsAsTable
+        Inherits DetailsforGridview
 
 #Region "Class Constructor"
 

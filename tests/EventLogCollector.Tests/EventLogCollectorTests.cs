@@ -1,0 +1,116 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Threading.Tasks;
+using Xunit;
+
+namespace EventLogCollector.Tests
+{
+    public class EventLogCollectorTests
+    {
+        static SystemModel Sys(string eventId) => new SystemModel { HostName = "DC1", DomainName = "EXAMPLE", EventId = eventId, EventRecordID = 42, ChangeMadeOn = "2024-05-01 10:00:00", Computer = "DC1.example.test", ProviderName = "Microsoft-Windows-Security-Auditing" };
+
+        [Fact]
+        public void EventIdsAreQueriedInBatchesOf22()
+        {
+            var ids = Enumerable.Range(4600, 47).Select(i => i.ToString()).ToList();
+            var batches = ids.BatchEventIds(22).ToList();
+            Assert.Equal(new[] { 22, 22, 3 }, batches.Select(b => b.Count));
+            Assert.Equal(ids, batches.SelectMany(b => b));
+        }
+
+        [Fact]
+        public async Task QuerySelectsTheEventIdsOfTheSecurityLogInTheSpan()
+        {
+            var query = new ConstructEventLogQuery();
+            var ids = new List<string> { "4624", "5136" };
+            Assert.Equal("<QueryList><Query Id=\"0\" Path=\"Security\"><Select Path=\"Security\">*[System[(EventID=4624 or EventID=5136)]]</Select></Query></QueryList>",
+                await query.SecurityEventLogQueryAsync("All available dates", ids, "2024-05-01 00:00:00", "2024-05-02 00:00:00"));
+            Assert.Contains("*[System[(EventID=4624 or EventID=5136) and TimeCreated[timediff(@SystemTime) &lt;= 2592000000]]]",
+                await query.SecurityEventLogQueryAsync("Last 30 days", ids, "2024-05-01 00:00:00", "2024-05-02 00:00:00"));
+            string custom = await query.SecurityEventLogQueryAsync("Custom range", ids, "2024-05-01 12:00:00", "2024-05-03 12:00:00");
+            Assert.Matches(@"TimeCreated\[@SystemTime&gt;='2024-05-01T\d\d:00:00\.000Z' and @SystemTime&lt;='2024-05-03T\d\d:00:00\.999Z'\]", custom);
+        }
+
+        [Fact]
+        public async Task AttributeChangeGivesAGeneralAndAnADEventsRow()
+        {
+            var data = new Dictionary<string, string> { { "SubjectUserSid", "S-1-5-21-1-2-3-500" }, { "SubjectUserName", "admin" }, { "SubjectDomainName", "EXAMPLE" },
+                { "ObjectDN", "CN=John Doe,CN=Users,DC=example,DC=test" }, { "ObjectClass", "user" }, { "AttributeLDAPDisplayName", "description" },
+                { "AttributeValue", "old text" }, { "OperationType", "%%14675" } };
+            var parallelism = new EventsDataParallelism();
+            DataTable[] rows = parallelism.GetEventRows(Sys("5136"), await parallelism.GetEventModelAsync(Sys("5136"), data));
+            Assert.Equal(new object[] { "DC1", "EXAMPLE", 42, "5136" }, rows[0].Rows[0].ItemArray.Take(4));
+            DataRow row = rows[1].Rows.Cast<DataRow>().Single();
+            Assert.Equal(42, row["Event Record ID"]);
+            Assert.Equal("EXAMPLE\\admin", row["Change made by"]);
+            Assert.Equal("Modified (Value Deleted)", row["Change Type"]);
+            Assert.Equal("Modified", row["Change TypeSearch"]);
+            Assert.Equal("John Doe", row["Object Name"]);
+            Assert.Equal("description", row["Property Name"]);
+            Assert.Equal("old text", row["Old Value"]);
+            Assert.Equal("", row["New Value"]);
+        }
+
+        [Fact]
+        public async Task FileAccessRowNamesTheRightAndThePath()
+        {
+            var data = new Dictionary<string, string> { { "SubjectUserName", "admin" }, { "SubjectDomainName", "EXAMPLE" }, { "ObjectType", "File" },
+                { "ObjectName", "C:\\Data\\a.txt" }, { "AccessList", "%%4417\n\t\t\t\t" }, { "AccessMask", "0x2" } };
+            var parallelism = new EventsDataParallelism();
+            DataRow row = parallelism.GetEventRows(Sys("4663"), await parallelism.GetEventModelAsync(Sys("4663"), data))[1].Rows[0];
+            Assert.Equal("WriteData", row["Access List"]);
+            Assert.Equal("Modified", row["Change Type"]);
+            Assert.Equal("\\\\DC1\\C:\\Data\\a.txt", row["Object Path"]);
+            Assert.Empty(parallelism.GetEventRows(Sys("4688"), await parallelism.GetEventModelAsync(Sys("4688"), data))[1].Rows);
+        }
+
+        [Fact]
+        public async Task DatabaseOperationsCreateBothTablesAndBulkCopyTheRows()
+        {
+            string server = Environment.GetEnvironmentVariable("SECURITY_SQL_SERVER") ?? "127.0.0.1,14330";
+            string database = "EventLogCollectorTests" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            string login = "Data Source=" + server + ";User ID=sa;Password=Security#1;MultipleActiveResultSets=True;Initial Catalog=";
+            using (var master = new SqlConnection(login + "master"))
+            {
+                master.Open();
+                new SqlCommand("CREATE DATABASE [" + database + "]", master).ExecuteNonQuery();
+            }
+            try
+            {
+                var db = new DatabaseOperations();
+                List<string> tables = await db.GetTableName("ADEvents", "EXAMPLE", "DC1");
+                var model = new LogOnModel { LogonType = "3", TargetUserName = "john", TargetDomainName = "EXAMPLE", ChangeMadeBy = "EXAMPLE\\john", IpAddress = "10.0.0.5" };
+                DataTable[] rows = new EventsDataParallelism().GetEventRows(Sys("4624"), model);
+                using (var con = new SqlConnection(login + database))
+                {
+                    Assert.False(await db.DoesTableExistsInDatabaseAsync(tables[0], con));
+                    await db.CreateGeneralTableAsync(tables[0], con);
+                    await db.CreateTableAsync(tables[1], con);
+                    Assert.True(await db.DoesTableExistsInDatabaseAsync(tables[0], con));
+                    Assert.True(await db.DoesTableExistsInDatabaseAsync(tables[1], con));
+                    Assert.True(await db.BulkCopy_InsertAsync(con, tables[0], rows[0]));
+                    Assert.True(await db.BulkCopy_InsertAsync(con, tables[1], rows[1]));
+                    con.Open();
+                    using (var reader = new SqlCommand("SELECT g.[Event ID], g.[Host Name], a.[Change made by], a.[Client Address], a.[Change Type] FROM [" + tables[0] + "] g JOIN [" + tables[1] + "] a ON a.[Event Record ID] = g.[Event Record ID]", con).ExecuteReader())
+                    {
+                        Assert.True(reader.Read());
+                        Assert.Equal(new object[] { "4624", "DC1", "EXAMPLE\\john", "10.0.0.5", "Logon" }, Enumerable.Range(0, 5).Select(reader.GetValue));
+                        Assert.False(reader.Read());
+                    }
+                }
+            }
+            finally
+            {
+                SqlConnection.ClearAllPools();
+                using (var master = new SqlConnection(login + "master"))
+                {
+                    master.Open();
+                    new SqlCommand("DROP DATABASE [" + database + "]", master).ExecuteNonQuery();
+                }
+            }
+        }
+    }
+}

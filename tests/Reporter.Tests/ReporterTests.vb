@@ -1,0 +1,77 @@
+Imports System.Data.SqlClient
+Imports System.IO.Compression
+Imports System.Reflection
+Imports Pelvera.ADChangeTracker.Reporter
+
+Public Class ReporterTests
+
+    Private Shared Function Env(ByVal name As String, ByVal fallback As String) As String
+        Return If(Environment.GetEnvironmentVariable(name), fallback)
+    End Function
+
+    Private Shared Function Table(ByVal name As String, ByVal columns As String, ByVal ParamArray values() As Object) As DataTable
+        Dim t As New DataTable(name)
+        For Each c As String In columns.Split("|"c)
+            t.Columns.Add(c)
+        Next
+        t.Rows.Add(values)
+        Return t
+    End Function
+
+    Private Shared Sub WriteSettings(ByVal fileName As String, ByVal ParamArray tables() As DataTable)
+        Dim ds As New DataSet()
+        ds.Tables.AddRange(tables)
+        ds.WriteXml(Product.ApplicationSettingsPath(fileName))
+    End Sub
+
+    ' The scheduled run behind the licence check: for each format, frmExporter reads the settings,
+    ' snapshots the domain and exports the rows of [example.test-ADCT_CH].
+    <Fact>
+    Public Sub ScheduledRunExportsTheDomainChangesInEachFormat()
+        Product.IsEvalVersion = False : blnIsEvalVersion = False
+        Directory.CreateDirectory(Product.ApplicationSettingsPath(""))
+        File.Delete(Product.ApplicationSettingsPath("USNSettings.xml"))
+        Dim pwd As String = Env("SECURITY_SQL_PASSWORD", "Security#1")
+        Assert.True(ProfileManagerBase.AddProfile("sa", pwd))
+        Dim sql As DataTable = Table("tblSQLServerSettings", "SQL Server Name|Authentication Mode|User Name", Env("SECURITY_SQL_SERVER", "127.0.0.1,14330"), "1", "sa")
+        WriteSettings(Utilities.DOMAIN_SETTINGS_FILE_NAME, Table("tblDomainList", "Domain Name|Domain COntroller Name|Tracking Scope|User Name|GPO Tracking|Event Log Collection",
+                                                                "example.test", Env("SECURITY_AD_HOST", "localhost"), "", "", "False", "False"))
+        WriteSettings(Utilities.OTHER_SERVER_SETTINGS_FILE_NAME, sql)
+        Dim db As String = Utilities.SQLDBName, cn As SqlConnection = Nothing, ch As String = "example.test-ADCT_CH"
+        If Not Database.DoesDatabaseExist(db) Then Assert.True(Database.CreateDatabase(db))
+        Assert.True(Database.OpenSQLConnection(db, cn))
+        If Database.DoesTableExistsInDatabase(cn, ch) Then Database.Zap(ch, cn) Else Database.ExecuteQuery("CREATE TABLE [" & ch & "]([Domain Name] nvarchar(25), [Host Name] nvarchar(255), [ReportGenerated Date] DateTime, [Object Name] nvarchar(255), [Object Path] nvarchar(4000), [Object Class] nvarchar(255), [Change Type] nvarchar(50),[Property Name] nvarchar(255),[Old Value] nvarchar(max),[New Value] nvarchar(max), [Change made by] nvarchar(255), [Change made on] DateTime)", cn)
+        Dim cmd As New SqlCommand("INSERT INTO [" & ch & "] ([Object Name],[Object Path],[Object Class],[Change Type],[Property Name],[Old Value],[New Value],[Change made by],[Change made on]) VALUES (@n,@p,@c,@t,@pn,@o,@v,@by,@on)", cn)
+        For Each v As Object() In {New Object() {"@n", "jdoe"}, {"@p", "CN=jdoe,CN=Users,DC=example,DC=test"}, {"@c", "user"}, {"@t", "Modified"}, {"@pn", "description"}, {"@o", "old text"}, {"@v", "new text"}, {"@by", "EXAMPLE\Administrator"}, {"@on", Now}}
+            cmd.Parameters.AddWithValue(CStr(v(0)), v(1))
+        Next
+        cmd.ExecuteNonQuery()
+        Database.CloseSQLCOnnection(cn)
+
+        For Each format As String In {"CSV", "HTML", "XLS"}
+            Dim outDir As String = Path.Combine(Path.GetTempPath(), "reporter-" & format)
+            If Directory.Exists(outDir) Then Directory.Delete(outDir, True)
+            WriteSettings(Utilities.OTHER_SERVER_SETTINGS_FILE_NAME, sql.Copy(), Table("tblTaskExportSettings",
+                "Task Name|Export|Export Format|Export Path|Create Time Stamp Folder|Print|Printer|Page Height|E-mail|E-mail Format|To Address|From Address|Mail Subject|Mail Body Text|SMTP Server|Is Zip Format",
+                "ADChangeTracker-Auditing", "True", format, outDir, "False", "False", "", "", "False", "", "", "", "", "", "", "False"))
+            Using form As New frmExporter()
+                Dim handle As IntPtr = form.Handle
+                GetType(frmExporter).GetMethod("CollectData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
+            End Using
+            Dim files() As String = Directory.GetFiles(outDir, "Active Directory - Auditing(example.test)*")
+            Assert.Single(files)
+            Dim text As String
+            If format = "XLS" Then
+                Assert.EndsWith(".xlsx", files(0))
+                Using zip As ZipArchive = ZipFile.OpenRead(files(0))
+                    text = String.Join("", zip.Entries.Select(Function(e) New StreamReader(e.Open()).ReadToEnd()))
+                End Using
+            Else
+                text = File.ReadAllText(files(0))
+            End If
+            Assert.Contains("CN=jdoe,CN=Users,DC=example,DC=test", text)
+            Assert.Contains("new text", text)
+        Next
+    End Sub
+
+End Class
