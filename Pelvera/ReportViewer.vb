@@ -13,18 +13,18 @@ Namespace Global.Pelvera.ReportViewer.Manager
     Public Class Main
         Private Const MODULE_NAME As String = "Pelvera.ReportViewer.Manager - Main"
         Private ReadOnly strAppName, strAppVersion, strAppShortName, strAppDirectory, strLicenseType As String
-        Private ReadOnly blnIsEval, blnShowViewer, blnShowExportDialog, blnAllowExport, blnIncludeSqlFormat As Boolean
+        Private ReadOnly blnIsEval, blnShowViewer, blnAllowExport, blnIncludeSqlFormat As Boolean
         Private ReadOnly lngEvalRecordCount As Long
         Private objTable As DataTable
         Private objPageSettings As New PageSettings()
-        Public ReadOnly Property ReportHeaders As New Dictionary(Of String, String)
+        Private ReadOnly Property ReportHeaders As New Dictionary(Of String, String)
 
         Public Sub New(ByVal applicationName As String, ByVal applicationVersion As String, ByVal applicationShortName As String, ByVal applicationDirectoryPath As String, ByVal errorLogFilePath As String, ByVal isEvalVersion As Boolean, ByVal licenseType As String, ByVal evalRecordCount As Long, ByVal showViewerWindow As Boolean, ByVal showExportDialog As Boolean, ByVal allowExport As Boolean, ByVal includeSqlFormat As Boolean)
             strAppName = applicationName : strAppVersion = applicationVersion : strAppShortName = applicationShortName
             strAppDirectory = applicationDirectoryPath : strLicenseType = licenseType
             mGlob.ErrLogFilePath = errorLogFilePath : mGlob.ProductShortName = applicationShortName
             blnIsEval = isEvalVersion : lngEvalRecordCount = evalRecordCount
-            blnShowViewer = showViewerWindow : blnShowExportDialog = showExportDialog
+            blnShowViewer = showViewerWindow
             blnAllowExport = allowExport : blnIncludeSqlFormat = includeSqlFormat
         End Sub
 

@@ -5,7 +5,7 @@
 Public Class ProgressBarDiag
     Inherits Form
     Private ReadOnly objSet As ExportProgressSettings
-    Private ReadOnly objMain As Main
+    Private ReadOnly objExportMain As Main
     Private ReadOnly lblStatus As New Label With {.Dock = DockStyle.Top, .Height = 30, .Text = "Processing..."}
     Private ReadOnly prgBar As New ProgressBar With {.Dock = DockStyle.Top, .Style = ProgressBarStyle.Marquee}
     Private ReadOnly btnCancel As New Button With {.Text = "Cancel", .Dock = DockStyle.Bottom}
@@ -14,7 +14,7 @@ Public Class ProgressBarDiag
 
     Public Sub New(ByVal objexportSet As ExportProgressSettings, ByVal ObjMain As Main)
         objSet = objexportSet
-        objMain = ObjMain
+        objExportMain = ObjMain
         Text = mGlob.ProductShortName
         FormBorderStyle = FormBorderStyle.FixedDialog
         StartPosition = FormStartPosition.CenterScreen
@@ -36,9 +36,9 @@ Public Class ProgressBarDiag
     Private Sub bgwExport_DoWork(sender As Object, e As ComponentModel.DoWorkEventArgs) Handles bgwExport.DoWork
         With objSet
             If .isSQL Then
-                objMain.ExportReportsInteractivewithSQL(.CustomformatObject, .SQLQuery, .DatabaseName_SQL, .SqlServername, .AuthenticationMode_SQL, .UserName, .Password, .IsHighlightNeeded, .ItemstoHighlightwithColor, .Columnkey, .ItemstoHiglight, .PermissionstoHighlight, .AccounttoHighlight, .IsCompareACLs, .ItemstoHighlightwithBackColor, .ColumnName, .grdDataTable)
+                objExportMain.ExportReportsInteractivewithSQL(.CustomformatObject, .SQLQuery, .DatabaseName_SQL, .SqlServername, .AuthenticationMode_SQL, .UserName, .Password, .IsHighlightNeeded, .ItemstoHighlightwithColor, .Columnkey, .ItemstoHiglight, .PermissionstoHighlight, .AccounttoHighlight, .IsCompareACLs, .ItemstoHighlightwithBackColor, .ColumnName, .grdDataTable)
             Else
-                objMain.ExportReportsInteractivewithSQLite(.CustomformatObject, .ApplicationDBFilename, .StrSQliteQuery, .IsHighlightNeeded, .ItemstoHighlightwithColor, .Columnkey, .ItemstoHiglight, .PermissionstoHighlight, .AccounttoHighlight, .IsCompareACLs, .ItemstoHighlightwithBackColor, .ColumnName, .grdDataTable, .IncludeGrouping)
+                objExportMain.ExportReportsInteractivewithSQLite(.CustomformatObject, .ApplicationDBFilename, .StrSQliteQuery, .IsHighlightNeeded, .ItemstoHighlightwithColor, .Columnkey, .ItemstoHiglight, .PermissionstoHighlight, .AccounttoHighlight, .IsCompareACLs, .ItemstoHighlightwithBackColor, .ColumnName, .grdDataTable, .IncludeGrouping)
             End If
         End With
     End Sub

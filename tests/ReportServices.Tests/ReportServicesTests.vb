@@ -40,8 +40,10 @@ Public Class ReportServicesTests
     End Sub
 
     <Fact> Sub CsvQuotesFieldsWithCommasAndQuotes()
-        Dim row = CsvRows(ScheduledExport("CSV", False, 10, Table(1, "CN=Smith, ""Bob""" & vbCrLf & "x"))).Single()
-        Assert.Equal({"row1", "CN=Smith, ""Bob"" x"}, row)
+        Dim data = Table(1, "CN=Smith, ""Bob""")
+        data.Rows.Add("row2", "a ""b""" & vbCrLf & "c")
+        Dim rows = CsvRows(ScheduledExport("CSV", False, 10, data))
+        Assert.Equal({"CN=Smith, ""Bob""", "a ""b"" c"}, rows.Select(Function(r) r(1)))
     End Sub
 
     <Fact> Sub ExcelRowsRollOverToNewSheets()
