@@ -1,6 +1,14 @@
 # Starts the stand-ins that the tests and the programs talk to (sourced by test.sh and the
 # README's start commands); each is started once and found running the next time.
 root=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
+mkdir -p "$root/.run"
+up() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
+if ! up 14330; then
+  [ -f "$root/stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll" ] || dotnet build "$root/stubs/SqlServer/SqlServer.csproj" -nologo -v q >/dev/null
+  mkdir -p "$root/.run/sqldata"
+  setsid nohup dotnet "$root/stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll" 14330 sa 'Security#1' "$root/.run/sqldata" >"$root/.run/sqlserver.log" 2>&1 &
+  for i in $(seq 100); do up 14330 && break; sleep 0.2; done
+fi
 bash "$root/stubs/samba/start.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/netapi32/build.sh" || return 1 2>/dev/null || exit 1
 export LD_LIBRARY_PATH="$root/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"

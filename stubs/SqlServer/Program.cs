@@ -249,7 +249,6 @@ class Conn
         }
         catch (SqlErr e)
         {
-            w.M.SetLength(0);
             w.Err(e.Num, e.Message, e.Cls);
             w.Done(type == 0x03 ? 0xFE : 0xFD, 2, 0);
         }
@@ -273,9 +272,10 @@ class Conn
         string user = S(40), db = S(68);
         if (db == "") db = "master";
         var found = Server.Find(db);
-        if (!string.Equals(user, Server.User, StringComparison.OrdinalIgnoreCase) || Encoding.Unicode.GetString(pw) != Server.Pass || found == null)
+        bool known = string.Equals(user, Server.User, StringComparison.OrdinalIgnoreCase) && Encoding.Unicode.GetString(pw) == Server.Pass;
+        if (!known || found == null)
         {
-            if (found == null && user.Length > 0)
+            if (known)
                 w.Err(4060, $"Cannot open database \"{db}\" requested by the login. The login failed.", 11);
             w.Err(18456, $"Login failed for user '{user}'.", 14);
             w.Done(0xFD, 2, 0);
@@ -719,7 +719,7 @@ class Conn
             int o = t.FindIndex(x => x.O("(")), e = Close(t, o);
             return new() { $"CREATE TABLE {Name(2)} ({string.Join(", ", Args(t, o + 1, e).Select(p => ColDef(t, p.a, p.b)))})" };
         }
-        if (t[0].W("CREATE") && t[1].W("INDEX")) return new() { $"CREATE INDEX {Q(t[4].S + "$" + t[2].S)} ON" + Render(t, 3 + 1) };
+        if (t[0].W("CREATE") && t[1].W("INDEX")) return new() { $"CREATE INDEX {Q(t[4].S + "$" + t[2].S)} ON" + Render(t, 4) };
         if (t[0].W("ALTER") && t[1].W("TABLE") && t[3].W("ADD"))
         {
             var res = new List<string>();
@@ -767,7 +767,7 @@ class Conn
         return sb.ToString();
     }
 
-    static readonly Dictionary<string, string> Units = new(StringComparer.OrdinalIgnoreCase) { ["second"] = "seconds", ["minute"] = "minutes", ["hour"] = "hours", ["day"] = "days" };
+    static readonly Dictionary<string, string> Units = new(StringComparer.OrdinalIgnoreCase) { ["second"] = "seconds" };
 
     void Render(List<Tok> t, int a, int b, StringBuilder sb, ref string limit)
     {
@@ -788,6 +788,7 @@ class Conn
                 i = e; continue;
             }
             if ((k.W("SYS") || k.W("INFORMATION_SCHEMA")) && i + 2 < b && t[i + 1].O(".")) { sb.Append(' ').Append(SysView(k.S + "." + t[i + 2].S)); i += 2; continue; }
+            if ((k.K == 'i' || k.K == 'w') && k.S.Equals("dbo", StringComparison.OrdinalIgnoreCase) && i + 1 < b && t[i + 1].O(".")) { i++; continue; }
             if (k.K == 'p' && k.S.Equals("@@TRANCOUNT", StringComparison.OrdinalIgnoreCase)) { sb.Append(Tx != 0 ? " 1" : " 0"); continue; }
             sb.Append(' ').Append(k.K switch { 'i' => Q(k.S), 's' => "'" + DateLit(k.S).Replace("'", "''") + "'", _ => k.S });
         }

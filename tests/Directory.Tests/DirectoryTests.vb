@@ -27,4 +27,15 @@ Public Class DirectoryTests
         Assert.False(Utilities.ADsOpenObjectEx("LDAP://" & Host & "/DC=example,DC=test", User, Password & "x", domain))
         Assert.Null(domain)
     End Sub
+
+    <Fact>
+    Public Sub NetBiosNamesComeFromTheDomainControllerWithTheRightPassword()
+        Dim auditInfo As New Pelvera.ADChangeTracker.Manager.AuditingInfoBase()
+        Dim domain As String = "", dc As String = "", message As String = ""
+        Assert.True(auditInfo.GetNetBiosName(Host, User, Password, domain, dc, message), message)
+        Assert.Equal("EXAMPLE", domain)
+        Assert.Equal("DC1", dc)
+        Assert.False(auditInfo.GetNetBiosName(Host, User, Password & "x", domain, dc, message))
+        Assert.NotEmpty(message)
+    End Sub
 End Class
