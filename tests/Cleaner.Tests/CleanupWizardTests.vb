@@ -42,9 +42,9 @@ Public Class CleanupWizardTests
     <Fact>
     Public Sub UninstallOnlyKeepsDatabaseTaskAndData()
         RunWizard("optOnlyUninstall", False)
-        Assert.True(DatabaseExists())
-        Assert.True(TaskExists())
-        Assert.True(File.Exists(Product.ApplicationSettingsPath("ServerSettings.XML")))
+        Assert.True(DatabaseExists(), "database")
+        Assert.True(TaskExists(), "task")
+        Assert.True(File.Exists(Product.ApplicationSettingsPath("ServerSettings.XML")), "settings")
     End Sub
 
     Private Sub RunWizard(ByVal optionName As String, ByVal deleteDatabase As Boolean)

@@ -52,15 +52,16 @@ Public Class AuditTests
         Database.CloseSQLCOnnection(cn)
     End Sub
 
-    <Fact>
-    Public Sub CollectKeepsTheDomainAndRecordsAChangedDescription()
-        Const domain As String = "example.test"
+    ''' <summary>
+    ''' Collects a fresh baseline of the domain, changes Bob's description, collects again (with the
+    ''' security event logs when asked) and returns the description's row of the change table.
+    ''' </summary>
+    Private Shared Function CollectTwiceAroundADescriptionChange(ByVal domain As String, ByVal collectEventLog As Boolean, ByRef oldDescription As String, ByRef newDescription As String, ByRef bobPath As String) As DataRow
         File.Delete(Product.ApplicationSettingsPath(Utilities.USN_SETTINGS_FILE_NAME))
-        DropTables(domain, "ADCT_Latest", "ADCT_LatestRef", "ADCT_CH", "ADCT_TS_D")
+        DropTables(domain, "ADCT_Latest", "ADCT_LatestRef", "ADCT_CH", "ADCT_TS_D", "ADCT_Logs", "ADCT_LogDumps")
         Dim audit As New Audit() With {.DomainName = domain, .HostName = Host, .UserName = User, .Password = Password,
-            .AuditingScope = {BaseDN}, .IncludeSubContainers = {True}, .IncludeGPOAuditing = False, .CollectEventLog = False}
-        Dim messages As New List(Of String)
-        audit.Collect(Sub(title, detail) messages.Add(title & detail))
+            .AuditingScope = {BaseDN}, .IncludeSubContainers = {True}, .IncludeGPOAuditing = False, .CollectEventLog = collectEventLog}
+        audit.Collect(Sub(title, detail) Return)
 
         Dim latest As DataTable = Query("SELECT * FROM [" & domain & "-ADCT_Latest]")
         Dim classOf = Function(account As String) latest.Rows.Cast(Of DataRow).Where(Function(r) String.Equals(r("sAMAccountName").ToString(), account, StringComparison.OrdinalIgnoreCase)).Select(Function(r) r("objectclass").ToString()).FirstOrDefault()
@@ -69,18 +70,42 @@ Public Class AuditTests
         Assert.Contains(latest.Rows.Cast(Of DataRow), Function(r) r("distinguishedname").ToString() = "OU=Sales," & BaseDN AndAlso r("objectclass").ToString() = "organizationalUnit")
 
         Dim bob As DirectoryEntry = New DirectorySearcher(New DirectoryEntry("LDAP://" & Host & "/" & BaseDN, User, Password), "(sAMAccountName=bob)").FindOne().GetDirectoryEntry()
-        Dim oldDescription As String = If(bob.Properties("description").Value, "").ToString()
-        Dim newDescription As String = "Staff member " & DateTime.Now.Ticks
+        oldDescription = If(bob.Properties("description").Value, "").ToString()
+        newDescription = "Staff member " & DateTime.Now.Ticks
+        bobPath = bob.Properties("distinguishedName").Value.ToString()
         bob.Properties("description").Value = newDescription
         bob.CommitChanges()
-        audit.Collect(Sub(title, detail) messages.Add(title & detail))
+        If collectEventLog Then
+            ' What the listener service stores for the DC's event 4662 of that change.
+            Dim cn As SqlClient.SqlConnection = Nothing
+            Assert.True(Database.OpenSQLConnection(Utilities.SQLDBName, cn))
+            If Not Database.DoesTableExistsInDatabase(cn, "ADCT_Listener_Logs") Then Database.ExecuteQuery("CREATE TABLE [ADCT_Listener_Logs]([Host Name] nvarchar(255), [Domain Name] nvarchar(25), [ReportGenerated Date] DateTime,[Change made by] nvarchar(255), [Change made on] DateTime, [Object Type] nvarchar(255), [Object Path] nvarchar(max), [Property Name] nvarchar(255),[Source] nvarchar(255), [Category]  nvarchar(100), [Type]  nvarchar(50), [Event ID]  nvarchar(10), [User]  nvarchar(255), [Computer]  nvarchar(255), [Description]  nvarchar(max))", cn, "")
+            Database.ExecuteQuery("INSERT INTO [ADCT_Listener_Logs] VALUES ('" & Host & "', '" & domain & "', '2026-01-02 03:04:05', 'EXAMPLE\helpdesk', '2026-01-02 03:04:05', 'user', '" & bobPath & "', 'description', 'Microsoft-Windows-Security-Auditing', 'Directory Service Access', 'Audit Success', '4662', 'N/A', 'dc1', 'An operation was performed on an object.')", cn, "")
+            Database.CloseSQLCOnnection(cn)
+        End If
+        audit.Collect(Sub(title, detail) Return)
 
-        Dim change As DataRow = Assert.Single(Query("SELECT * FROM [" & domain & "-ADCT_CH]").Rows.Cast(Of DataRow), Function(r) String.Equals(r("Property Name").ToString(), "description", StringComparison.OrdinalIgnoreCase))
-        Assert.Equal(bob.Properties("distinguishedName").Value.ToString(), change("Object Path"))
+        Return Assert.Single(Query("SELECT * FROM [" & domain & "-ADCT_CH]").Rows.Cast(Of DataRow), Function(r) String.Equals(r("Property Name").ToString(), "description", StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    <Fact>
+    Public Sub CollectKeepsTheDomainAndRecordsAChangedDescription()
+        Dim oldDescription As String = Nothing, newDescription As String = Nothing, bobPath As String = Nothing
+        Dim change As DataRow = CollectTwiceAroundADescriptionChange("example.test", False, oldDescription, newDescription, bobPath)
+        Assert.Equal(bobPath, change("Object Path"))
         Assert.Equal("Modified", change("Change Type"))
         Assert.Equal(oldDescription, change("Old Value"))
         Assert.Equal(newDescription, change("New Value"))
-        Assert.Equal(1, Query("SELECT * FROM [ADCT_TS] WHERE [Domain Name]='" & domain & "'").Rows.Count)
+        ' The first run takes the baseline; the second finds the change and keeps the history row.
+        Assert.Equal(1, Query("SELECT * FROM [ADCT_TS] WHERE [Domain Name]='example.test'").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CollectWithEventLogsTellsWhoMadeTheChange()
+        Dim oldDescription As String = Nothing, newDescription As String = Nothing, bobPath As String = Nothing
+        Dim change As DataRow = CollectTwiceAroundADescriptionChange("events.test", True, oldDescription, newDescription, bobPath)
+        Assert.Equal("EXAMPLE\helpdesk", change("Change made by"))
+        Assert.Empty(Query("SELECT * FROM [ADCT_Listener_Logs] WHERE [Domain Name]='events.test'").Rows)
     End Sub
 
     <Fact>

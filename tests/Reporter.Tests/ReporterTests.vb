@@ -40,10 +40,11 @@ Public Class ReporterTests
         Dim db As String = Utilities.SQLDBName, cn As SqlConnection = Nothing, ch As String = "example.test-ADCT_CH"
         If Not Database.DoesDatabaseExist(db) Then Assert.True(Database.CreateDatabase(db))
         Assert.True(Database.OpenSQLConnection(db, cn))
-        If Database.DoesTableExistsInDatabase(cn, ch) Then Database.Zap(ch, cn) Else Database.ExecuteQuery("CREATE TABLE [" & ch & "]([Domain Name] nvarchar(25), [Host Name] nvarchar(255), [ReportGenerated Date] DateTime, [Object Name] nvarchar(255), [Object Path] nvarchar(4000), [Object Class] nvarchar(255), [Change Type] nvarchar(50),[Property Name] nvarchar(255),[Old Value] nvarchar(max),[New Value] nvarchar(max), [Change made by] nvarchar(255), [Change made on] DateTime)", cn)
+        If Database.DoesTableExistsInDatabase(cn, ch) Then Database.ExecuteQuery("DELETE FROM [" & ch & "]", cn) Else Database.ExecuteQuery("CREATE TABLE [" & ch & "]([Domain Name] nvarchar(25), [Host Name] nvarchar(255), [ReportGenerated Date] DateTime, [Object Name] nvarchar(255), [Object Path] nvarchar(4000), [Object Class] nvarchar(255), [Change Type] nvarchar(50),[Property Name] nvarchar(255),[Old Value] nvarchar(max),[New Value] nvarchar(max), [Change made by] nvarchar(255), [Change made on] DateTime)", cn)
         Dim cmd As New SqlCommand("INSERT INTO [" & ch & "] ([Object Name],[Object Path],[Object Class],[Change Type],[Property Name],[Old Value],[New Value],[Change made by],[Change made on]) VALUES (@n,@p,@c,@t,@pn,@o,@v,@by,@on)", cn)
-        For Each v As Object() In {New Object() {"@n", "jdoe"}, {"@p", "CN=jdoe,CN=Users,DC=example,DC=test"}, {"@c", "user"}, {"@t", "Modified"}, {"@pn", "description"}, {"@o", "old text"}, {"@v", "new text"}, {"@by", "EXAMPLE\Administrator"}, {"@on", Now}}
-            cmd.Parameters.AddWithValue(CStr(v(0)), v(1))
+        Dim values() As Object = {"jdoe", "CN=jdoe,CN=Users,DC=example,DC=test", "user", "Modified", "description", "old text", "new text", "EXAMPLE\Administrator", Now}
+        For i As Integer = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("@" & "n p c t pn o v by on".Split(" "c)(i), values(i))
         Next
         cmd.ExecuteNonQuery()
         Database.CloseSQLCOnnection(cn)
@@ -62,7 +63,7 @@ Public Class ReporterTests
             Assert.Single(files)
             Dim text As String
             If format = "XLS" Then
-                Assert.EndsWith(".xlsx", files(0))
+                Assert.EndsWith(".xlsx", files(0).ToLowerInvariant())
                 Using zip As ZipArchive = ZipFile.OpenRead(files(0))
                     text = String.Join("", zip.Entries.Select(Function(e) New StreamReader(e.Open()).ReadToEnd()))
                 End Using

@@ -79,9 +79,7 @@ Public Class EventLogs
             ListenerStatusInfo.SetListenerStatusInfo(Hosts.Values.Select(Function(h) ListenerStatusInfo.GetMyActiveDirectoryDefaults(h.HostName, h.DomainName)).ToList())
 
             For Each host As WatchedHost In Hosts.Values
-                With host
-                    host.Listener = If(String.IsNullOrEmpty(.UserName), New EventLogListener(.HostName), New EventLogListener(.HostName, .DomainName, .UserName, .Password))
-                End With
+                host.Listener = If(String.IsNullOrEmpty(host.UserName), New EventLogListener(host.HostName), New EventLogListener(host.HostName, host.DomainName, host.UserName, host.Password))
                 Dim settings As New EventLogSettings()
                 settings.LogPathName = LOG_PATH_NAME
                 settings.PathType = PathType.LogName
