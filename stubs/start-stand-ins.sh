@@ -1,7 +1,8 @@
 # Starts the stand-ins that the tests and the programs talk to (sourced by test.sh and the
 # README's start commands); each is started once and found running the next time.
 root=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
-mkdir -p "$root/.run" ~/ADChangeTracker/Settings  # and the data folder that the installer makes
+# with the data folder that the installer makes, and the Desktop folder that Windows has
+mkdir -p "$root/.run" ~/ADChangeTracker/Settings ~/Desktop
 up() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 if ! up 14330; then
   [ -f "$root/stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll" ] || dotnet build "$root/stubs/SqlServer/SqlServer.csproj" -nologo -v q >/dev/null
