@@ -54,6 +54,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub WriteToLogAppendsToTheProductLog()
         Dim log As String = Product.CurrentPath("ADChangeTrackerErrorLog.Log")
+        Directory.CreateDirectory(Product.CurrentPath(""))
         Assert.Equal(Product.CurrentPath(Product.XML_SETTINGS_FOLDER_NAME), Path.GetDirectoryName(Product.ApplicationSettingsPath("x.xml")))
         Utilities.WriteToLog("Tests", "WriteToLog", "first message")
         Utilities.WriteToLog("Tests", "WriteToLog", "numbered message", 42)
