@@ -12,6 +12,9 @@ fi
 dotnet build Security.sln -nologo -v q -clp:ErrorsOnly || exit 1
 mkdir -p tools .run
 cp -r ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 tools/
+# Mono's LDAP client can throw on a reader thread of its own after a search has ended; keep
+# such a thread's exception from ending the whole test run.
+sed -i 's#<runtime>#<runtime><legacyUnhandledExceptionPolicy enabled="1"/>#' tools/net48/xunit.console.exe.config
 source stubs/start-stand-ins.sh
 passed=0; failed=0
 for dll in tests/*/bin/*.Tests.dll; do

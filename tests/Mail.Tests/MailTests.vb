@@ -19,7 +19,10 @@ Public Class MailTests
         Dim mail As String = Directory.GetFiles(MailFolder, "*.eml").Select(Function(f) File.ReadAllText(f)).Single(Function(m) m.Contains(subject))
         Assert.Contains("admin@example.test", mail)
         Assert.Contains("audit@example.test", mail)
-        Assert.Contains("Changes- OU-Staff.csv", mail)
+        ' The report goes as "<report name>.csv", with ":" and "=" made "-", and carries the report's rows.
+        Dim attachment = Text.RegularExpressions.Regex.Match(mail, "filename=""Changes- OU-Staff\.csv""\r\n\r\n([A-Za-z0-9+/=\r\n]+)", Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Assert.True(attachment.Success)
+        Assert.Contains("CN=Jane,OU=Staff,DC=example,DC=test", Text.Encoding.UTF8.GetString(Convert.FromBase64String(attachment.Groups(1).Value)))
     End Sub
 
     <Fact>
