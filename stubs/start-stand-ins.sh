@@ -10,6 +10,12 @@ if ! up 14330; then
   setsid nohup dotnet "$root/stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll" 14330 sa 'Security#1' "$root/.run/sqldata" >"$root/.run/sqlserver.log" 2>&1 &
   for i in $(seq 100); do up 14330 && break; sleep 0.2; done
 fi
+if ! up 2525; then
+  [ -f "$root/stubs/Smtp/bin/Debug/net10.0/SmtpStandIn.dll" ] || dotnet build "$root/stubs/Smtp/SmtpStandIn.csproj" -nologo -v q >/dev/null
+  setsid nohup dotnet "$root/stubs/Smtp/bin/Debug/net10.0/SmtpStandIn.dll" 2525 "$root/.run/mail" >"$root/.run/smtp.log" 2>&1 &
+  for i in $(seq 100); do up 2525 && break; sleep 0.2; done
+fi
 bash "$root/stubs/samba/start.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/netapi32/build.sh" || return 1 2>/dev/null || exit 1
+export SECURITY_SMTP_MAIL="$root/.run/mail"
 export LD_LIBRARY_PATH="$root/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"

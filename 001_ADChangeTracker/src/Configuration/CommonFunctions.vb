@@ -713,8 +713,8 @@ Namespace Configuration
             End Select
             Select Case objSchedule.ScheduleType
                 Case 0, 1, 2, 3, 4
-                    ATaskInfo.StartDate = objSchedule.StartDate.ToString("MM/dd/yyyy")
-                    ATaskInfo.EndDate = objSchedule.EndDate.ToString("MM/dd/yyyy")
+                    ATaskInfo.StartDate = CDate(objSchedule.StartDate).ToString("MM/dd/yyyy")
+                    ATaskInfo.EndDate = CDate(objSchedule.EndDate).ToString("MM/dd/yyyy")
                     ATaskInfo.StartTime = objSchedule.StartDate & " " & objSchedule.StartTime
                     ' An empty end date means the task has no end date.
                     ATaskInfo.EndDateSelected = (objSchedule.EndDate <> "")
