@@ -17,5 +17,6 @@ if ! up 2525; then
 fi
 bash "$root/stubs/samba/start.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/netapi32/build.sh" || return 1 2>/dev/null || exit 1
+bash "$root/stubs/user32/build.sh" || return 1 2>/dev/null || exit 1
 export SECURITY_SMTP_MAIL="$root/.run/mail"
 export LD_LIBRARY_PATH="$root/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"

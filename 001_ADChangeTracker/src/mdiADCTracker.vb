@@ -74,9 +74,10 @@ Public Class mdiADCTracker
         End If
         
         ' The licence screen above runs first so the user sees it before the window closes; Exit
-        ' Sub keeps the configuration wizard from opening on a closing form.
+        ' Sub keeps the configuration wizard from opening on a closing form. Inside Load the close is
+        ' posted, as Mono cannot close a form before its Load has returned.
         If Product.gIsEvalPeriodExpired = True Or Product.LicenseType = "" Then
-            Me.Close()
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
             Exit Sub
         End If
 
@@ -106,7 +107,7 @@ Public Class mdiADCTracker
                 ' taken.
                 If (dtDomainTable Is Nothing) OrElse dtDomainTable.Rows.Count <= 0 Then
                     MessageBox.Show("Unable to save Active Directory snapshot due to following reason:" & vbCrLf & "Could not find Domain Settings", "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Me.Close()
+                    Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
                     Return
                 End If
                 ' A new progress object is assigned each run; since the field is WithEvents,
