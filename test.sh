@@ -2,7 +2,8 @@
 # Builds Security and runs its tests on a clean checkout: installs what it lacks (Debian's
 # mono-complete and xvfb), builds Security.sln, starts the stand-ins the tests talk to, runs every
 # tests/*/bin/*.Tests.dll with xunit.runner.console under Mono in xvfb-run, and ends with
-# "N passed, N failed".
+# "N passed, N failed". The runner is copied beside the programs in bin/, so that the tests, like
+# the programs, find the programs beside Application.StartupPath.
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -10,16 +11,16 @@ if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null; then
   apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q mono-complete xvfb >/dev/null || exit 1
 fi
 dotnet build Security.sln -nologo -v q -clp:ErrorsOnly || exit 1
-mkdir -p tools .run
-cp -r ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 tools/
+mkdir -p .run
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* bin/
 # Mono's LDAP client can throw on a reader thread of its own after a search has ended; keep
 # such a thread's exception from ending the whole test run.
-sed -i 's#<runtime>#<runtime><legacyUnhandledExceptionPolicy enabled="1"/>#' tools/net48/xunit.console.exe.config
+sed -i 's#<runtime>#<runtime><legacyUnhandledExceptionPolicy enabled="1"/>#' bin/xunit.console.exe.config
 source stubs/start-stand-ins.sh
 passed=0; failed=0
 for dll in tests/*/bin/*.Tests.dll; do
   xml=".run/$(basename "$dll" .dll).xml"
-  xvfb-run -a mono tools/net48/xunit.console.exe "$dll" -parallel none -xml "$xml"
+  xvfb-run -a mono bin/xunit.console.exe "$dll" -parallel none -xml "$xml"
   read -r p f < <(python3 -c "import sys,xml.etree.ElementTree as E;a=E.parse(sys.argv[1]).getroot().find('assembly');print(a.get('passed'),int(a.get('failed'))+int(a.get('errors') or 0))" "$xml" 2>/dev/null || echo "0 1")
   passed=$((passed + p)); failed=$((failed + f))
 done
