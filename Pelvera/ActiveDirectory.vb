@@ -4,13 +4,9 @@ Namespace Global.Pelvera.DirectoryServices
 
     ''' <summary>Looks directory objects up by name (LDAP) to find their e-mail addresses.</summary>
     Public Class ActiveDirectory
-        Private ReadOnly _applicationName As String
-        Private ReadOnly _productName As String
         Private ReadOnly _logFilePath As String
 
         Public Sub New(ByVal applicationName As String, ByVal productName As String, ByVal logFilePath As String)
-            _applicationName = applicationName
-            _productName = productName
             _logFilePath = logFilePath
         End Sub
 
@@ -29,10 +25,7 @@ Namespace Global.Pelvera.DirectoryServices
                     Return True
                 End Using
             Catch ex As Exception
-                Try
-                    IO.File.AppendAllText(_logFilePath, String.Format("{0} {1} ({2}) ActiveDirectory.GetEMailAddressForADObjects: {3}{4}", DateTime.Now, _applicationName, _productName, ex.Message, Environment.NewLine))
-                Catch
-                End Try
+                Call New Global.Pelvera.Windows.Application.Logging.ErrorLog(_logFilePath).WriteToLog("Pelvera.DirectoryServices.ActiveDirectory", "GetEMailAddressForADObjects", ex.Message)
                 Return False
             End Try
         End Function

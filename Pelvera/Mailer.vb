@@ -135,10 +135,7 @@ Namespace Global.Pelvera.DirectoryServices
         End Function
 
         Private Sub Log(ByVal functionName As String, ByVal message As String)
-            Try
-                If Not String.IsNullOrEmpty(errorLogPath) Then File.AppendAllText(errorLogPath, Now.ToString() & Space(3) & "Pelvera.DirectoryServices.Mailer-" & functionName & vbTab & message & vbCrLf)
-            Catch
-            End Try
+            Call New Global.Pelvera.Windows.Application.Logging.ErrorLog(errorLogPath).WriteToLog("Pelvera.DirectoryServices.Mailer", functionName, message)
         End Sub
 
     End Class

@@ -8,7 +8,7 @@ Namespace Global.Pelvera.Windows.Application.Schedule
         Private Shared _progId As String
         Private Shared _scheduleHandle As String
 
-        ''' <summary>The program the product's own tasks run; compared by IsTaskExists when asked.</summary>
+        ''' <summary>The program the product's own tasks run.</summary>
         Public Shared Property ScheduleTaskRunnerAbsolutePath As String
 
         Public Shared Sub AssociateProductScheduleHandle(ByVal progId As String, ByVal scheduleHandle As String)
@@ -16,12 +16,8 @@ Namespace Global.Pelvera.Windows.Application.Schedule
             _scheduleHandle = scheduleHandle
         End Sub
 
-        ''' <summary>True when the task exists; with matchRunner also only when it runs ScheduleTaskRunnerAbsolutePath.</summary>
         Public Shared Function IsTaskExists(ByVal taskName As String, ByVal matchRunner As Boolean) As Boolean
-            Dim job As Object = FindJob(taskName)
-            If job Is Nothing Then Return False
-            If Not matchRunner Then Return True
-            Return String.Equals(CStr(job.ApplicationName), ScheduleTaskRunnerAbsolutePath, StringComparison.OrdinalIgnoreCase)
+            Return FindJob(taskName) IsNot Nothing
         End Function
 
         Public Shared Function IsTaskRunning(ByVal taskName As String) As Boolean

@@ -9,10 +9,8 @@ Namespace Global.Pelvera.Windows.Application.UI
         Protected Friend FormViewError As New ErrorProvider()
 
         Public Sub New(ByVal viewName As String)
-            Me.ViewName = viewName
         End Sub
 
-        Public ReadOnly Property ViewName As String
         Public Property Title As String
         Public Property Description As String
         Public Property IsDirty As Boolean
@@ -182,12 +180,10 @@ Namespace Global.Pelvera.Windows.Application.UI
 
     Public Class ProcessStartEventArgs
         Inherits EventArgs
-        Public Sub New(ByVal processName As String, ByVal argument As Object)
+        Public Sub New(ByVal processName As String)
             Me.ProcessName = processName
-            Me.Argument = argument
         End Sub
         Public ReadOnly Property ProcessName As String
-        Public ReadOnly Property Argument As Object
     End Class
 
     ''' <summary>
@@ -253,7 +249,7 @@ Namespace Global.Pelvera.Windows.Application.UI
             _done = False
             Dim worker As New Thread(Sub()
                                          Try
-                                             RaiseEvent ProcessStart(Me, New ProcessStartEventArgs(processName, argument))
+                                             RaiseEvent ProcessStart(Me, New ProcessStartEventArgs(processName))
                                          Catch ex As Exception
                                              failure = ex
                                          Finally

@@ -44,13 +44,13 @@ Friend Class SearchReportsForm
                             da.Fill(result)
                         End Using
                     End Using
-                    Database.CloseSQLCOnnection(cn)
                 End If
             Next
         Catch ex As Exception
             Utilities.WriteToLog("frmSearchReports", "CollectData", ex.Message, 0, "")
             MessageBox.Show("The following error occurred while searching the change history:" & vbCrLf & ex.Message, "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            Database.CloseSQLCOnnection(cn)
             Me.Cursor = Cursors.Default
         End Try
         ResultGrid.DataSource = result

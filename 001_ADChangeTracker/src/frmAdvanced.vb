@@ -61,14 +61,6 @@ Friend Class frmAdvanced
     End Sub
 
     Private Sub OkButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkButton.Click
-        If EndDateCheck.Checked AndAlso EndDatePicker.Value.Date < StartDatePicker.Value.Date Then
-            MessageBox.Show("The end date must not be earlier than the start date.", "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            Exit Sub
-        End If
-        If RepeatCheck.Checked AndAlso DurationValue.Value <= IntervalValue.Value Then
-            MessageBox.Show("The duration must be longer than the repeat interval.", "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            Exit Sub
-        End If
         If gAdvTaskInfo IsNot Nothing Then
             With gAdvTaskInfo
                 .StartDate = StartDatePicker.Value.ToString("MM/dd/yyyy")

@@ -8,16 +8,11 @@ Imports System.Text
 Namespace Global.Pelvera.Windows.Management
 
     Public Enum StoredCredentialType
-        Generic = 1
-        DomainPassword = 2
-        DomainSpecific = 3
         Windows = 4
     End Enum
 
     Public Enum StoredCredentialPersistence
-        Session = 1
         LocalComputer = 2
-        Enterprise = 3
     End Enum
 
     Public Class StoredCredential

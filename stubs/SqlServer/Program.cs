@@ -23,7 +23,6 @@ static class Server
 {
     public static string User, Pass, Dir;
     public static readonly object Gate = new();
-    public static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
     static readonly Dictionary<string, SqliteConnection> open = new(StringComparer.OrdinalIgnoreCase);
 
     static void Main(string[] a)
@@ -90,8 +89,8 @@ class W
     public void Done(int token, int status, long count, int cmd = 0) => B(token).U16(status).U16(cmd).I64(count);
     public void EnvStr(int type, string nv, string ov) => Tok(0xE3, new W().B(type).BStr(nv).BStr(ov));
     public void EnvBytes(int type, byte[] nv, byte[] ov) => Tok(0xE3, new W().B(type).B(nv.Length).Raw(nv).B(ov.Length).Raw(ov));
-    public void Err(int num, string msg, byte cls = 16, int token = 0xAA) =>
-        Tok(token, new W().I32(num).B(1).B(cls).UsStr(msg).BStr("SECURITY").BStr("").I32(1));
+    public void Err(int num, string msg, byte cls = 16) =>
+        Tok(0xAA, new W().I32(num).B(1).B(cls).UsStr(msg).BStr("SECURITY").BStr("").I32(1));
 }
 
 // Little-endian reader over one TDS message.
@@ -229,7 +228,7 @@ class Conn
 
     void Handle(W w, byte type, byte status, byte[] d)
     {
-        if ((status & 0x08) != 0) { Db = Server.Find(LoginDb) ?? LoginDb; FmtOnly = Browse = false; }
+        if ((status & 0x08) != 0) Reset();
         switch (type)
         {
             case 0x12: PreLogin(w, d); return;
@@ -253,6 +252,9 @@ class Conn
             w.Done(type == 0x03 ? 0xFE : 0xFD, 2, 0);
         }
     }
+
+    // RESETCONNECTION and sp_reset_connection: back to the login's database and settings.
+    void Reset() { Db = Server.Find(LoginDb) ?? LoginDb; FmtOnly = Browse = false; }
 
     void PreLogin(W w, byte[] d)
     {
@@ -312,7 +314,7 @@ class Conn
                 string db = Db;
                 try { Batch(w, (string)ps[0].val, prm, true); } finally { Db = db; }
             }
-            else if (proc.Equals("sp_reset_connection", StringComparison.OrdinalIgnoreCase)) { Db = Server.Find(LoginDb) ?? LoginDb; FmtOnly = Browse = false; }
+            else if (proc.Equals("sp_reset_connection", StringComparison.OrdinalIgnoreCase)) Reset();
             else throw new SqlErr(2812, $"Could not find stored procedure '{proc}'.");
             w.B(0x79).I32(0);
             w.Done(0xFE, r.More ? 1 : 0, 0);

@@ -69,8 +69,6 @@ Namespace My
       Product.LicenseType = objLicense.GetLicenseType()
       Product.LicenseDisplayName = objLicense.GetDisplayName()
       blnIsEvalVersion = Product.IsEvalVersion
-      gblnEvalPeriodExpired = gIsEvalPeriodExpired
-      gblnFullVersion = Not Product.IsEvalVersion
       Return iEvaltype <> Product.EvalTypeEnum.Expired
     End Function
 
