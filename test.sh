@@ -1,14 +1,15 @@
 #!/usr/bin/env bash
 # Builds Security and runs its tests on a clean checkout: installs what it lacks (Debian's
-# mono-complete and xvfb), builds Security.sln, starts the stand-ins the tests talk to, runs every
-# tests/*/bin/*.Tests.dll with xunit.runner.console under Mono in xvfb-run, and ends with
+# mono-complete, xvfb, openbox, cups, printer-driver-cups-pdf), builds Security.sln, starts the
+# stand-ins the tests talk to, runs every tests/*/bin/*.Tests.dll with xunit.runner.console under
+# Mono on the desktop stand-in (stubs/desktop.sh: Xvfb and openbox), and ends with
 # "N passed, N failed". The runner is copied beside the programs in bin/, so that the tests, like
 # the programs, find the programs beside Application.StartupPath.
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null; then
-  apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q mono-complete xvfb >/dev/null || exit 1
+if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v openbox >/dev/null || ! command -v cupsd >/dev/null; then
+  apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q mono-complete xvfb openbox cups printer-driver-cups-pdf >/dev/null || exit 1
 fi
 dotnet build Security.sln -nologo -v q -clp:ErrorsOnly || exit 1
 mkdir -p .run
@@ -20,7 +21,7 @@ source stubs/start-stand-ins.sh
 passed=0; failed=0
 for dll in tests/*/bin/*.Tests.dll; do
   xml=".run/$(basename "$dll" .dll).xml"
-  xvfb-run -a mono bin/xunit.console.exe "$dll" -parallel none -xml "$xml"
+  stubs/desktop.sh mono bin/xunit.console.exe "$dll" -parallel none -xml "$xml"
   read -r p f < <(python3 -c "import sys,xml.etree.ElementTree as E;a=E.parse(sys.argv[1]).getroot().find('assembly');print(a.get('passed'),int(a.get('failed'))+int(a.get('errors') or 0))" "$xml" 2>/dev/null || echo "0 1")
   passed=$((passed + p)); failed=$((failed + f))
 done

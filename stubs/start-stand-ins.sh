@@ -15,6 +15,14 @@ if ! up 2525; then
   setsid nohup dotnet "$root/stubs/Smtp/bin/Debug/net10.0/SmtpStandIn.dll" 2525 "$root/.run/mail" >"$root/.run/smtp.log" 2>&1 &
   for i in $(seq 100); do up 2525 && break; sleep 0.2; done
 fi
+# the printer: Debian's CUPS with a cups-pdf queue "PDF", the default, that prints into ~/PDF
+if [ "$(lpstat -r 2>/dev/null)" != "scheduler is running" ]; then
+  cupsd
+  for i in $(seq 50); do [ "$(lpstat -r 2>/dev/null)" = "scheduler is running" ] && break; sleep 0.2; done
+fi
+if ! lpstat -p PDF >/dev/null 2>&1; then
+  lpadmin -p PDF -v cups-pdf:/ -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd -E 2>/dev/null && lpadmin -d PDF
+fi
 bash "$root/stubs/samba/start.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/netapi32/build.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/user32/build.sh" || return 1 2>/dev/null || exit 1
