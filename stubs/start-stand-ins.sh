@@ -26,5 +26,12 @@ fi
 bash "$root/stubs/samba/start.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/netapi32/build.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/user32/build.sh" || return 1 2>/dev/null || exit 1
+# the listener service, entered as its installer enters it (ProjectInstaller's name, the product code that the
+# service remover uninstalls) in the service control manager stand-in's table; msiexec.exe stands in on the PATH
+services=${XDG_CONFIG_HOME:-$HOME/.config}/ServiceControl/Services.txt
+mkdir -p "$(dirname "$services")"
+grep -q "^ADCT Listener Service	" "$services" 2>/dev/null ||
+  printf 'ADCT Listener Service\tADCT Listener Service\t%s\t{5F03ABC9-24D9-45DE-A70E-AEA509B3864C}\n' "$root/bin/ADCTListenerService.exe" >> "$services"
+export PATH="$root/stubs/ServiceControl:$PATH"
 export SECURITY_SMTP_MAIL="$root/.run/mail"
 export LD_LIBRARY_PATH="$root/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
