@@ -4,8 +4,9 @@ Imports ADChangeTracker
 ''' <summary>
 ''' Runs the main window as ADChangeTracker's My.Application does (its default instance) on a
 ''' message loop, while a timer plays the user: it takes the given steps one by one (menu clicks),
-''' steps each modal window it meets through its Next button and then closes it, and closes the
-''' windows a step leaves open.
+''' plays a modal window its part where the test gives one, else steps it through its Next button
+''' and then closes it, waits for the windows that close themselves, and closes the windows a step
+''' leaves open.
 ''' </summary>
 Public Class MainWindowTests
 
@@ -19,6 +20,8 @@ Public Class MainWindowTests
     Private Class User
         Public Seen As New List(Of String)
         Public Errors As New List(Of Exception)
+        Public Plays As New Dictionary(Of String, Action(Of Form))
+        Public Waits As New List(Of String)
         Private ReadOnly _main As Form
         Private ReadOnly _steps As Queue(Of Action)
         Private ReadOnly _nexts As New Dictionary(Of Form, Integer)
@@ -36,7 +39,13 @@ Public Class MainWindowTests
 
         Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
             Dim dialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
-            If dialog IsNot Nothing Then
+            If dialog IsNot Nothing AndAlso Waits.Contains(dialog.GetType().Name) Then
+                If Not Seen.Contains(dialog.GetType().Name) Then Seen.Add(dialog.GetType().Name)
+            ElseIf dialog IsNot Nothing AndAlso Plays.ContainsKey(dialog.GetType().Name) AndAlso Not _nexts.ContainsKey(dialog) Then
+                Seen.Add(dialog.GetType().Name)
+                _nexts(dialog) = 0
+                dialog.BeginInvoke(New MethodInvoker(Sub() Plays(dialog.GetType().Name)(dialog)))
+            ElseIf dialog IsNot Nothing Then
                 Seen.Add(dialog.GetType().Name)
                 Dim nextButton As Button = TryCast(dialog.Controls.Find("NextButton", True).FirstOrDefault(), Button)
                 Dim count As Integer = 0
@@ -92,9 +101,17 @@ Public Class MainWindowTests
         Return Sub() CType(Activator.CreateInstance(Program.GetType(typeName), BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, args, Nothing), Form).ShowDialog()
     End Function
 
-    ''' <summary>Mono has no ServiceController (System.ServiceProcess throws NotImplementedException).</summary>
-    Private Shared Function IsServiceControllerAbsence(ByVal ex As Exception) As Boolean
-        Return TypeOf ex.GetBaseException() Is NotImplementedException AndAlso ex.GetBaseException().StackTrace.Contains("System.ServiceProcess")
+    ''' <summary>Clicks the menu or toolbar item of that name.</summary>
+    Private Shared Function Click(ByVal main As Form, ByVal name As String) As Action
+        Return Sub() MenuItems(main).First(Function(i) i.Name = name).PerformClick()
+    End Function
+
+    Private Shared Function Button(ByVal window As Form, ByVal name As String) As Button
+        Return window.Controls.Find(name, True).OfType(Of Button).FirstOrDefault()
+    End Function
+
+    Private Shared Function Setting(ByVal name As String, ByVal fallback As String) As String
+        Return If(Environment.GetEnvironmentVariable(name), fallback)
     End Function
 
     <Fact>
@@ -118,20 +135,93 @@ Public Class MainWindowTests
         Dim main As mdiADCTracker = DefaultMainWindow()
         Dim items As List(Of ToolStripItem) = MenuItems(main).Where(Function(i) i.Text.Replace("&", "") <> "Exit").OrderBy(Function(i) i.Text.StartsWith("&About")).ToList()
         Dim steps As List(Of Action) = items.Select(Function(i) New Action(AddressOf i.PerformClick)).ToList()
-        ' The windows behind the listener-service check, which Mono's missing ServiceController stops:
-        ' shown as the menus would show them.
-        steps.InsertRange(steps.Count - 1, {ShowWindow("ADChangeTracker.AlertForm", "The service - 'ADCT Listener Service' is not installed.", 2),
-            ShowWindow("ADChangeTracker.frmService", "ADCT Listener Service"), ShowWindow("ADChangeTracker.Configuration.ServiceAlertsForm"),
-            ShowWindow("ADChangeTracker.Configuration.CheckForChangesWizardForm"), ShowWindow("ADChangeTracker.SearchReportsForm"), ShowWindow("ADChangeTracker.SearchEventsReportsForm")})
+        steps.InsertRange(steps.Count - 1, {ShowWindow("ADChangeTracker.SearchReportsForm"), ShowWindow("ADChangeTracker.SearchEventsReportsForm")})
         Dim user As New User(main, steps)
         Application.Run(main)
-        Assert.Empty(user.Errors.Where(Function(ex) Not IsServiceControllerAbsence(ex)))
+        Assert.Empty(user.Errors)
+        ' AlertForm: Track Changes finds the listener service installed but stopped.
         For Each window As String In {"ConfigurationWizardForm", "frmChangeReports", "SearchDialog", "SearchEventsForm", "frmTaskManager", "frmProfileManagerDialog", "ConfigurationSettingsForm", "TipsForm",
-                                      "AlertForm", "frmService", "ServiceAlertsForm", "CheckForChangesWizardForm", "SearchReportsForm", "SearchEventsReportsForm"}
+                                      "AlertForm", "frmService", "ServiceAlertsForm", "SearchReportsForm", "SearchEventsReportsForm"}
             Assert.Contains(window, user.Seen)
         Next
         ' The last step, About, shows the refusing licence screen, after which the window closes.
         Assert.True(main.IsDisposed)
+    End Sub
+
+    Private Shared Function LicensedMainWindow() As mdiADCTracker
+        Product.giEvalFlag = 2
+        Product.gIsEvalPeriodExpired = False
+        Product.LicenseType = "Standard"
+        Return DefaultMainWindow()
+    End Function
+
+    <Fact>
+    Public Sub ServiceControllerStartsRestartsAndStopsTheListener()
+        Dim main As mdiADCTracker = LicensedMainWindow()
+        Dim statuses As New List(Of String)
+        Dim user As New User(main, {Click(main, "ServiceControllerMenuItem")})
+        user.Plays("frmService") = Sub(window)
+                                       Dim status As Label = window.Controls.OfType(Of Label).First(Function(l) l.Text.StartsWith("Status:"))
+                                       statuses.Add(status.Text)
+                                       For Each action As String In {"&Start", "&Restart", "S&top"}
+                                           window.Controls.OfType(Of Button).First(Function(b) b.Text = action).PerformClick()
+                                           statuses.Add(status.Text)
+                                           statuses.Add(New Pelvera.ADChangeTracker.Utility.Equipments.WindowsService("ADCT Listener Service").Status.ToString())
+                                       Next
+                                       window.Close()
+                                   End Sub
+        Dim log As String = Product.CurrentPath("ADChangeTrackerErrorLog.Log")
+        IO.File.Delete(log)
+        Application.Run(main)
+        Assert.Empty(user.Errors)
+        Assert.Equal({"Status: Stopped", "Status: Running", "Running", "Status: Running", "Running", "Status: Stopped", "Stopped"}, statuses)
+        ' The listener itself ran: it was stopped twice, by Restart and by Stop.
+        Assert.Equal(2, IO.File.ReadAllLines(log).Count(Function(l) l.Contains("ListenerService-OnStop")))
+    End Sub
+
+    <Fact>
+    Public Sub TrackChangesNowTakesASnapshotAndShowsTheChangeReports()
+        Dim main As mdiADCTracker = LicensedMainWindow()
+        Dim adUser As String = Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
+        Assert.True(ProfileManagerBase.AddProfile(adUser, Setting("SECURITY_AD_PASSWORD", "Security#1")))
+        IO.File.Delete(Product.ApplicationSettingsPath(Utilities.OTHER_SERVER_SETTINGS_FILE_NAME))
+        Dim writer As Type = Program.GetType("ADChangeTracker.Configuration.SettingsXmlWriter")
+        Assert.True(writer.GetMethod("WriteSQLServerSettingstoXML").Invoke(Nothing, {Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330"), Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL, "sa", Setting("SECURITY_SQL_PASSWORD", "Security#1")}))
+        IO.File.Delete(Product.ApplicationSettingsPath(Utilities.DOMAIN_SETTINGS_FILE_NAME))
+        Dim domains As DataTable = Utilities.GetDomainServerSettingsFromXML()
+        domains.Rows.Add("example.test", Setting("SECURITY_AD_HOST", "localhost"), "", adUser, Nothing, Nothing, 0, 0, True, Now, Now, False, False)
+        Dim settings As New DataSet() With {.Namespace = "urn:adc:files:domainsettings"}
+        settings.Tables.Add(domains)
+        settings.WriteXml(Product.ApplicationSettingsPath(Utilities.DOMAIN_SETTINGS_FILE_NAME))
+        Dim description As String = "Sales lead " & Now.Ticks
+        Dim changeAlice As Action = Sub()
+                                        Dim directory As New DirectoryServices.DirectoryEntry("LDAP://" & Setting("SECURITY_AD_HOST", "localhost") & "/DC=example,DC=test", adUser, Setting("SECURITY_AD_PASSWORD", "Security#1"))
+                                        Dim alice As DirectoryServices.DirectoryEntry = New DirectoryServices.DirectorySearcher(directory, "(sAMAccountName=alice)").FindOne().GetDirectoryEntry()
+                                        alice.Properties("description").Value = description
+                                        alice.CommitChanges()
+                                    End Sub
+
+        ' A snapshot, a change in the directory, and the snapshot that finds it.
+        Dim user As New User(main, {Click(main, "CheckForChangesButton"), changeAlice, Click(main, "CheckForChangesButton")})
+        ' Check for changes now: Next to the delivery page, then Finish.
+        user.Plays("CheckForChangesWizardForm") = Sub(window)
+                                                      Button(window, "NextButton").PerformClick()
+                                                      Button(window, "FinishButton").PerformClick()
+                                                  End Sub
+        ' The snapshot runs from the progress dialog's own Activated, which closes the dialog when done.
+        user.Waits.Add("frmRotatingProgressDialog")
+        Application.Run(main)
+        Assert.Empty(user.Errors)
+        For Each window As String In {"AlertForm", "CheckForChangesWizardForm", "frmRotatingProgressDialog", "frmChangeReports"}
+            Assert.Contains(window, user.Seen)
+        Next
+        Dim cn As SqlClient.SqlConnection = Nothing
+        Assert.True(Database.OpenSQLConnection(Utilities.SQLDBName, cn))
+        Using changes As New SqlClient.SqlCommand("SELECT [Change Type] FROM [example.test-ADCT_CH] WHERE [Property Name] = 'description' AND [New Value] = @value", cn)
+            changes.Parameters.AddWithValue("@value", description)
+            Assert.Equal("Modified", changes.ExecuteScalar())
+        End Using
+        Database.CloseSQLCOnnection(cn)
     End Sub
 
 End Class
