@@ -3,7 +3,8 @@
  * NetWkstaGetInfo(server, 100) asks that DC's directory over LDAP (libldap): the computer name is the first RDN of
  * the rootDSE's serverName, the NetBIOS domain name is the nETBIOSName of the crossRef of the default naming
  * context. Without credentials the directory refuses the second question and the call answers access denied (5),
- * as Windows does; WNetAddConnection3 to \\server\IPC$ keeps the user and password for that server until
+ * as Windows does; WNetAddConnection3 to \\server\IPC$ checks the user and password, when given, with a bind to that
+ * server: wrong ones answer the logon failure (1326) and are not kept, right ones are kept for that server until
  * WNetCancelConnection2, and NetWkstaGetInfo binds with them.
  * Strings: Mono hands VB Declare's ByVal String parameters over as UTF-8 (VBByRefStr), whatever the Declare's
  * charset, and NETRESOURCE's LPTStr fields too; WKSTA_INFO_100's LPWStr fields are read back as UTF-16.
@@ -38,24 +39,29 @@ static char *first(LDAP *ld, const char *base, int scope, const char *filter, co
     ldap_value_free_len(vals); ldap_msgfree(res);
     return v;
 }
+static int logon(const char *server, const char *user, const char *password, LDAP **ld) { /* an LDAP result code */
+    char uri[300];
+    int version = 3;
+    struct timeval tv = { 10, 0 };
+    struct berval cred = { strlen(password), (char *)password };
+    snprintf(uri, sizeof uri, "ldap://%s", server);
+    if (ldap_initialize(ld, uri) != LDAP_SUCCESS) return LDAP_SERVER_DOWN;
+    ldap_set_option(*ld, LDAP_OPT_PROTOCOL_VERSION, &version);
+    ldap_set_option(*ld, LDAP_OPT_NETWORK_TIMEOUT, &tv);
+    ldap_set_option(*ld, LDAP_OPT_REFERRALS, LDAP_OPT_OFF);
+    return ldap_sasl_bind_s(*ld, user, LDAP_SASL_SIMPLE, &cred, NULL, NULL, NULL);
+}
 static uint16_t *put(uint16_t *p, const char *s) { while (*s) *p++ = (unsigned char)*s++; *p = 0; return p + 1; }
 
 uint32_t NetWkstaGetInfo(const char *servername, uint32_t level, uint8_t **bufptr) {
     if (level != 100) return 124; /* ERROR_INVALID_LEVEL */
     const char *server = host(servername ? servername : "localhost");
-    char uri[300];
-    snprintf(uri, sizeof uri, "ldap://%s", server);
-    int i = find(server), rc, version = 3;
-    struct timeval tv = { 10, 0 };
+    int i = find(server), rc;
     uint32_t status = 53; /* ERROR_BAD_NETPATH */
     char *dn = NULL, *cfg = NULL, *srv = NULL, *dom = NULL, filter[600];
     LDAP *ld = NULL;
-    if (ldap_initialize(&ld, uri) != LDAP_SUCCESS) return status;
-    ldap_set_option(ld, LDAP_OPT_PROTOCOL_VERSION, &version);
-    ldap_set_option(ld, LDAP_OPT_NETWORK_TIMEOUT, &tv);
-    ldap_set_option(ld, LDAP_OPT_REFERRALS, LDAP_OPT_OFF);
-    struct berval cred = { i >= 0 ? strlen(conns[i].password) : 0, i >= 0 ? conns[i].password : "" };
-    rc = ldap_sasl_bind_s(ld, i >= 0 ? conns[i].user : "", LDAP_SASL_SIMPLE, &cred, NULL, NULL, NULL);
+    rc = logon(server, i >= 0 ? conns[i].user : "", i >= 0 ? conns[i].password : "", &ld);
+    if (!ld) return status;
     if (rc == LDAP_INVALID_CREDENTIALS) status = 1326; /* ERROR_LOGON_FAILURE */
     if (rc != LDAP_SUCCESS) goto out;
     dn = first(ld, "", LDAP_SCOPE_BASE, "(objectClass=*)", "defaultNamingContext", &rc);
@@ -101,11 +107,19 @@ uint32_t WNetCancelConnection2(const char *name, uint32_t flags, int force) {
 
 uint32_t WNetAddConnection3(void *hwnd, NETRESOURCE *res, const char *password, const char *username, uint32_t flags) {
     WNetCancelConnection2(res->remote, 0, 0);
+    char *server = sharehost(res->remote);
+    if ((username && *username) || (password && *password)) {
+        LDAP *ld = NULL;
+        int rc = logon(server, username ? username : "", password ? password : "", &ld);
+        if (ld) ldap_unbind_ext_s(ld, NULL, NULL);
+        if (rc != LDAP_SUCCESS) { free(server); return rc == LDAP_INVALID_CREDENTIALS ? 1326 /* ERROR_LOGON_FAILURE */ : 53; }
+    }
     for (int i = 0; i < MAXC; i++) if (!conns[i].server) {
-        conns[i].server = sharehost(res->remote);
+        conns[i].server = server; server = NULL;
         conns[i].user = strdup(username ? username : "");
         conns[i].password = strdup(password ? password : "");
         break;
     }
+    free(server);
     return 0;
 }

@@ -37,5 +37,7 @@ Public Class DirectoryTests
         Assert.Equal("DC1", dc)
         Assert.False(auditInfo.GetNetBiosName(Host, User, Password & "x", domain, dc, message))
         Assert.NotEmpty(message)
+        ' As in the wizard's "Add domain", the right password after a wrong one on the same DC connects.
+        Assert.True(auditInfo.GetNetBiosName(Host, User, Password, domain, dc, message), message)
     End Sub
 End Class
