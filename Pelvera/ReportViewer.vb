@@ -132,9 +132,12 @@ Namespace Global.Pelvera.ReportViewer.Manager
             AddHandler objDocument.PrintPage,
                 Sub(sender As Object, e As PrintPageEventArgs)
                     Using objFont As New Font("Arial", 8)
-                        Dim y As Single = e.MarginBounds.Top, h As Single = objFont.GetHeight(e.Graphics) + 2
+                        ' In points (the margins come in hundredths of an inch): Mono's printer graphics place text in points whatever the page unit.
+                        e.Graphics.PageUnit = GraphicsUnit.Point
+                        Dim rctBounds As New RectangleF(e.MarginBounds.Left * 0.72F, e.MarginBounds.Top * 0.72F, e.MarginBounds.Width * 0.72F, e.MarginBounds.Height * 0.72F)
+                        Dim y As Single = rctBounds.Top, h As Single = objFont.GetHeight(e.Graphics) + 2
                         Dim DrawLine = Sub(values As IEnumerable(Of String))
-                                           Dim x As Single = e.MarginBounds.Left, w As Single = e.MarginBounds.Width / Math.Max(1, values.Count())
+                                           Dim x As Single = rctBounds.Left, w As Single = rctBounds.Width / Math.Max(1, values.Count())
                                            For Each strValue As String In values
                                                e.Graphics.DrawString(strValue, objFont, Brushes.Black, New RectangleF(x, y, w, h))
                                                x += w
@@ -148,7 +151,7 @@ Namespace Global.Pelvera.ReportViewer.Manager
                             y += h
                         End If
                         DrawLine(objTable.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
-                        While intRow < intRows AndAlso y + h <= e.MarginBounds.Bottom
+                        While intRow < intRows AndAlso y + h <= rctBounds.Bottom
                             DrawLine(objTable.Rows(intRow).ItemArray.Select(Function(v) v.ToString()))
                             intRow += 1
                         End While
