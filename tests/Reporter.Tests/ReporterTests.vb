@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.IO.Compression
-Imports System.Reflection
+Imports System.Windows.Forms
 Imports Pelvera.ADChangeTracker.Reporter
 
 Public Class ReporterTests
@@ -24,10 +24,11 @@ Public Class ReporterTests
         ds.WriteXml(Product.ApplicationSettingsPath(fileName))
     End Sub
 
-    ' The scheduled run behind the licence check: for each format, frmExporter reads the settings,
-    ' snapshots the domain and exports the rows of [example.test-ADCT_CH].
+    ' The scheduled run behind the licence check, as its My.Application runs it: frmExporter on a message loop, where the
+    ' window manager's Activated starts the work. For each format it reads the settings, snapshots the domain and exports
+    ' the rows of [example.test-ADCT_CH]; the CSV run also prints them (the printer "PDF" writes ~/PDF) and mails them.
     <Fact>
-    Public Sub ScheduledRunExportsTheDomainChangesInEachFormat()
+    Public Sub ScheduledRunExportsPrintsAndMailsTheDomainChanges()
         Product.IsEvalVersion = False : blnIsEvalVersion = False
         Directory.CreateDirectory(Product.ApplicationSettingsPath(""))
         File.Delete(Product.ApplicationSettingsPath("USNSettings.xml"))
@@ -49,16 +50,19 @@ Public Class ReporterTests
         cmd.ExecuteNonQuery()
         Database.CloseSQLCOnnection(cn)
 
+        Dim started As Date = Now, subject As String = "Scheduled report " & Guid.NewGuid().ToString("N")
         For Each format As String In {"CSV", "HTML", "XLS"}
-            Dim outDir As String = Path.Combine(Path.GetTempPath(), "reporter-" & format)
+            Dim outDir As String = Path.Combine(Path.GetTempPath(), "reporter-" & format), all As String = (format = "CSV").ToString()
             If Directory.Exists(outDir) Then Directory.Delete(outDir, True)
             WriteSettings(Utilities.OTHER_SERVER_SETTINGS_FILE_NAME, sql.Copy(), Table("tblTaskExportSettings",
                 "Task Name|Export|Export Format|Export Path|Create Time Stamp Folder|Print|Printer|Page Height|E-mail|E-mail Format|To Address|From Address|Mail Subject|Mail Body Text|SMTP Server|Is Zip Format",
-                "ADChangeTracker-Auditing", "True", format, outDir, "False", "False", "", "", "False", "", "", "", "", "", "", "False"))
-            Using form As New frmExporter()
-                Dim handle As IntPtr = form.Handle
-                GetType(frmExporter).GetMethod("CollectData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
-            End Using
+                "ADChangeTracker-Auditing", "True", format, outDir, "False", all, "", "", all, "CSV", "admin@example.test", "adct@example.test", subject, "See attached.", Env("SECURITY_SMTP_SERVER", "127.0.0.1:2525"), "False"))
+            ' Without a window manager no Activated comes: the deadline closes the window and the checks below fail.
+            Dim form As New frmExporter(), deadline As New Timer With {.Interval = 180000}
+            AddHandler deadline.Tick, Sub() form.Close()
+            deadline.Start()
+            Application.Run(form)
+            deadline.Dispose()
             Dim files() As String = Directory.GetFiles(outDir, "Active Directory - Auditing(example.test)*")
             Assert.Single(files)
             Dim text As String
@@ -73,6 +77,17 @@ Public Class ReporterTests
             Assert.Contains("CN=jdoe,CN=Users,DC=example,DC=test", text)
             Assert.Contains("new text", text)
         Next
+        Dim mail As String = Directory.GetFiles(Env("SECURITY_SMTP_MAIL", "/tmp/security-mail"), "*.eml").Select(Function(f) File.ReadAllText(f)).Single(Function(m) m.Contains(subject))
+        Assert.Contains("admin@example.test", mail)
+        Assert.Contains("filename=""Active Directory - Auditing(example.test).CSV""", mail)
+        ' cups-pdf writes the printed pages to ~/PDF of the printing user a moment after the job is queued (Mono names every job "Untitled").
+        Dim pdfDir As String = Env("SECURITY_PDF_DIR", Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"))
+        Dim printed As Func(Of Boolean) = Function() Directory.Exists(pdfDir) AndAlso Directory.GetFiles(pdfDir, "*.pdf").Any(Function(f) File.GetLastWriteTime(f) >= started)
+        For i As Integer = 1 To 100
+            If printed() Then Exit For
+            Threading.Thread.Sleep(300)
+        Next
+        Assert.True(printed(), "no PDF printed into " & pdfDir)
     End Sub
 
 End Class
