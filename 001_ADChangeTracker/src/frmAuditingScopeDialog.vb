@@ -172,6 +172,7 @@ Public Class frmAuditingScopeDialog
             .Columns.Item(0).Width = (.Width * 3 / 4) - 25
             .Columns.Item(1).HeaderText = "Include Sub Containers"
             .Columns.Item(1).Width = 123
+            .Columns.Item(2).MinimumWidth = 2
             .Columns.Item(2).Width = 2
         End With
     End Sub
