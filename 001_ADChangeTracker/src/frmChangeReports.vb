@@ -57,7 +57,6 @@ Public Class frmChangeReports
                 m_DomainGuid = ""
             Else
                 ShowDescriptionPanel(True)
-                AddTabstoTreeView()
                 m_DomainName = ""
                 m_DomainGuid = ""
                 If e.Node.ImageKey = "domain" Then
@@ -68,6 +67,8 @@ Public Class frmChangeReports
                     m_DomainName = CStr(e.Node.Parent.Tag)
                     m_DomainGuid = e.Node.Parent.Name
                 End If
+                ' Adding the first tab may raise SelectedIndexChanged, which reads the domain above.
+                AddTabstoTreeView()
                 If tabReportTabs1.TabPages.Count <> 0 Then
                     ' Assigning the tab that is already selected raises no SelectedIndexChanged,
                     ' so the handler is called directly. Any other tab raises the event when
