@@ -106,13 +106,13 @@ Public Class frmTaskManager
                     ' dropped from the tree.
                     If Not selNode.ImageKey <> "clock" Then
                         CleanUpHistoryInstance(selNode.Text)
-                        Me.HistoryTreeView.Nodes.Remove(selNode)
+                        selNode.Remove()
                     End If
                 Else
                     DeleteChildNodes(selNode)
                 End If
 
-                Me.HistoryTreeView.Nodes.Remove(selNode)
+                selNode.Remove()
             End If
         End If
     End Sub
@@ -136,7 +136,7 @@ Public Class frmTaskManager
 
 
         For Each selNode As Windows.Forms.TreeNode In SelNodesToBeDeleted
-            Me.HistoryTreeView.Nodes.Remove(selNode)
+            selNode.Remove()
         Next
         SelNodesToBeDeleted.Clear()
 
