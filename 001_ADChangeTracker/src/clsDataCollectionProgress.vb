@@ -23,7 +23,19 @@ Public Class clsDataCollectionProgress
         ProgressDialog.CanCancel = CancelButtonEnabled
         ProgressDialog.CancelCommand.Visible = gblnShowCancelButton
         If Not String.IsNullOrEmpty(ProcessName) Then ProgressDialog.Text = ProcessName
+        AddHandler ProgressDialog.OnCollectChangeEventHandler1, AddressOf ShowStatus
         ProgressDialog.ShowDialog()
         System.Windows.Forms.Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Raised on the dialog's worker thread: the title goes to the overall label and the
+    ''' description to the current one, on the dialog's UI thread.
+    ''' </summary>
+    Private Sub ShowStatus(ByVal messageTitle As String, ByVal messageDescription As String)
+        ProgressDialog.BeginInvoke(New MethodInvoker(Sub()
+                                                         ProgressDialog.OverallDescriptionLabel.Text = messageTitle
+                                                         ProgressDialog.CurrentDescriptionLabel.Text = messageDescription
+                                                     End Sub))
     End Sub
 End Class
