@@ -11,7 +11,7 @@ Public Class MainWindowTests
 
     Private Shared ReadOnly Program As Assembly = GetType(mdiADCTracker).Assembly
 
-    Private Shared Function DefaultMainWindow() As mdiADCTracker
+    Friend Shared Function DefaultMainWindow() As mdiADCTracker
         Dim forms As Object = Program.GetType("ADChangeTracker.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
         Return CType(forms.GetType().GetProperty("mdiADCTracker").GetValue(forms), mdiADCTracker)
     End Function
@@ -31,6 +31,8 @@ Public Class MainWindowTests
             _steps = New Queue(Of Action)(steps)
             AddHandler _timer.Tick, AddressOf Tick
             AddHandler Application.ThreadException, Sub(s, e) Errors.Add(e.Exception)
+            ' Stopped with its window, so that it plays no part in the next test's windows.
+            AddHandler main.FormClosed, Sub(s, e) _timer.Stop()
             _timer.Start()
         End Sub
 
