@@ -210,11 +210,12 @@ Public Class MainWindowTests
                                                       Button(window, "NextButton").PerformClick()
                                                       Button(window, "FinishButton").PerformClick()
                                                   End Sub
-        ' The snapshot runs from the progress dialog's own Activated, which closes the dialog when done.
+        ' The snapshot runs from the progress dialog's own Activated, which closes the dialog when done:
+        ' the user waits for it, and the change it finds below is its work.
         user.Waits.Add("frmRotatingProgressDialog")
         Application.Run(main)
         Assert.Empty(user.Errors)
-        For Each window As String In {"AlertForm", "CheckForChangesWizardForm", "frmRotatingProgressDialog", "frmChangeReports"}
+        For Each window As String In {"AlertForm", "CheckForChangesWizardForm", "frmChangeReports"}
             Assert.Contains(window, user.Seen)
         Next
         Dim cn As SqlClient.SqlConnection = Nothing

@@ -160,6 +160,15 @@ Public Class NewUserRunTests
         Return user
     End Function
 
+    ''' <summary>Drops the product's database, so that a run starts with no history, as a new user's.</summary>
+    Private Shared Sub DropDatabase()
+        Database.SQLServerName = Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330")
+        Database.SQLServerLoginName = "sa"
+        Database.SQLServerLoginAuth = Setting("SECURITY_SQL_PASSWORD", "Security#1")
+        Database.SQLAuthenticationType = Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL
+        If Database.DoesDatabaseExist(Utilities.SQLDBName) Then Assert.True(Database.DeleteDataBase(Utilities.SQLDBName))
+    End Sub
+
     ''' <summary>Gives Bob a new description, so that the next snapshot finds a change.</summary>
     Private Shared Sub ChangeBob()
         Dim root As New DirectoryEntry("LDAP://" & Host & "/DC=example,DC=test", Setting("SECURITY_AD_USER", "EXAMPLE\Administrator"), Password)
@@ -203,29 +212,34 @@ Public Class NewUserRunTests
 
     <Fact>
     Public Sub OpeningAHistoryInstanceShowsItsChangesWithNoErrorBox()
-        Run({}) ' the baseline, where the database has none
+        DropDatabase()
+        Run({}) ' the baseline
         ChangeBob()
-        Dim rows As Integer = -1
+        Dim rows As Integer = -1, emptyBuckets As Integer = -1
         Dim reports As frmChangeReports = Nothing
         Dim user As Player = Run({},
             Function() Main() IsNot Nothing AndAlso Click(Part(Main(), "AdReportsMenuItem")),
             Function()
                 reports = Application.OpenForms.OfType(Of frmChangeReports).FirstOrDefault()
-                Dim instance As TreeNode = If(reports Is Nothing, Nothing, Nodes(Part(reports, "ReportTree").Nodes).LastOrDefault(Function(n) n.ImageKey = "clock"))
+                Dim instance As TreeNode = If(reports Is Nothing, Nothing, Nodes(Part(reports, "ReportTree").Nodes).LastOrDefault(Function(n) n.ImageKey = "clock" AndAlso CStr(n.Parent.Parent.Tag) = "EXAMPLE"))
                 Return instance IsNot Nothing AndAlso Post(Sub() instance.TreeView.SelectedNode = instance)
             End Function,
             Function()
                 If Main() Is Nothing OrElse Part(reports, "ReportTree").SelectedNode.ImageKey <> "clock" Then Return False
                 rows = Part(reports, "grdReportData").Rows.Count
+                emptyBuckets = Nodes(Part(reports, "ReportTree").Nodes).Count(Function(n) n.ImageKey = "SchFolder" AndAlso n.Nodes.Count = 0)
                 Return True
             End Function)
         Assert.True(rows > 0)
+        ' The date folders without instances (Yesterday, Last Week, ...) are left out of the tree.
+        Assert.Equal(0, emptyBuckets)
         Assert.Empty(user.Seen.Where(Function(s) s <> "TipsForm"))
     End Sub
 
     <Fact>
     Public Sub DeletedHistoryInstanceLeavesTheTree()
-        Run({}) ' the baseline, where the database has none
+        DropDatabase()
+        Run({}) ' the baseline
         ChangeBob()
         Dim deleted As String = Nothing, left As Boolean = True, answered As String = ""
         Run({},

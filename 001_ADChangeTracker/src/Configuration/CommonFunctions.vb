@@ -1603,7 +1603,7 @@ L1:
                             End If
 
                             If ChildTreeNode.Nodes.Count <= 0 Then
-                                objTreeView.Nodes.Remove(ChildTreeNode)
+                                ChildTreeNode.Remove()
                             End If
 
                         Next
