@@ -42,7 +42,6 @@ namespace System.ServiceProcess
         {
             get
             {
-                Entry();
                 string[] state = State();
                 return state == null ? ServiceControllerStatus.Stopped : (ServiceControllerStatus)Enum.Parse(typeof(ServiceControllerStatus), state[2]);
             }
@@ -95,10 +94,11 @@ namespace System.ServiceProcess
             get { return Path.Combine(Folder, Entry()[0] + ".state"); }
         }
 
-        /// <summary>The running host's process id, port and status; null when no host runs.</summary>
+        /// <summary>The running host's process id, port and status; null when no host runs. An unknown service throws.</summary>
         string[] State()
         {
-            string[] state = File.Exists(StateFile) ? File.ReadAllText(StateFile).Split(' ') : null;
+            string file = StateFile;
+            string[] state = File.Exists(file) ? File.ReadAllText(file).Split(' ') : null;
             try
             {
                 if (state != null) Process.GetProcessById(int.Parse(state[0])).Dispose();
