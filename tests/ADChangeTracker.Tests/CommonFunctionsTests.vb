@@ -14,15 +14,11 @@ Public Class CommonFunctionsTests
         Return Program.GetType("ADChangeTracker.Configuration.CommonFunctions").GetMethod(name, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, args)
     End Function
 
-    Private Shared Function Setting(ByVal name As String, ByVal fallback As String) As String
-        Return If(Environment.GetEnvironmentVariable(name), fallback)
-    End Function
-
     <Fact>
     Public Sub ADsOpenObjectBindsTheDomainOnlyWithTheRightPassword()
-        Dim host As String = Setting("SECURITY_AD_HOST", "localhost")
-        Dim user As String = Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
-        Dim password As String = Setting("SECURITY_AD_PASSWORD", "Security#1")
+        Dim host As String = MainWindowTests.Setting("SECURITY_AD_HOST", "localhost")
+        Dim user As String = MainWindowTests.Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
+        Dim password As String = MainWindowTests.Setting("SECURITY_AD_PASSWORD", "Security#1")
         Assert.True(CallFunction("ADsOpenObject", "example.test", host, user, password, False, False, Nothing))
         Dim args() As Object = {"example.test", host, user, password & "x", False, True, Nothing}
         Assert.False(CallFunction("ADsOpenObject", args))

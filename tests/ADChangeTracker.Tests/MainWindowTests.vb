@@ -112,9 +112,17 @@ Public Class MainWindowTests
         Return window.Controls.Find(name, True).OfType(Of Button).FirstOrDefault()
     End Function
 
-    Private Shared Function Setting(ByVal name As String, ByVal fallback As String) As String
+    Friend Shared Function Setting(ByVal name As String, ByVal fallback As String) As String
         Return If(Environment.GetEnvironmentVariable(name), fallback)
     End Function
+
+    ''' <summary>Gives the account a new description in the directory, so that the next snapshot finds a change.</summary>
+    Friend Shared Sub ChangeDescription(ByVal account As String, ByVal description As String)
+        Dim directory As New DirectoryServices.DirectoryEntry("LDAP://" & Setting("SECURITY_AD_HOST", "localhost") & "/DC=example,DC=test", Setting("SECURITY_AD_USER", "EXAMPLE\Administrator"), Setting("SECURITY_AD_PASSWORD", "Security#1"))
+        Dim entry As DirectoryServices.DirectoryEntry = New DirectoryServices.DirectorySearcher(directory, "(sAMAccountName=" & account & ")").FindOne().GetDirectoryEntry()
+        entry.Properties("description").Value = description
+        entry.CommitChanges()
+    End Sub
 
     <Fact>
     Public Sub RefusedLicenceClosesTheMainWindowAfterItsScreen()
@@ -129,12 +137,9 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub LicensedMainWindowOpensTheWindowsOfItsMenus()
-        Product.giEvalFlag = 2
-        Product.gIsEvalPeriodExpired = False
-        Product.LicenseType = "Standard"
         ' Without domain settings the start-up configuration wizard opens first.
         IO.File.Delete(Product.ApplicationSettingsPath(Utilities.DOMAIN_SETTINGS_FILE_NAME))
-        Dim main As mdiADCTracker = DefaultMainWindow()
+        Dim main As mdiADCTracker = LicensedMainWindow()
         Dim items As List(Of ToolStripItem) = MenuItems(main).Where(Function(i) i.Text.Replace("&", "") <> "Exit").OrderBy(Function(i) i.Text.StartsWith("&About")).ToList()
         Dim steps As List(Of Action) = items.Select(Function(i) New Action(AddressOf i.PerformClick)).ToList()
         steps.InsertRange(steps.Count - 1, {ShowWindow("ADChangeTracker.SearchReportsForm"), ShowWindow("ADChangeTracker.SearchEventsReportsForm")})
@@ -150,7 +155,7 @@ Public Class MainWindowTests
         Assert.True(main.IsDisposed)
     End Sub
 
-    Private Shared Function LicensedMainWindow() As mdiADCTracker
+    Friend Shared Function LicensedMainWindow() As mdiADCTracker
         Product.giEvalFlag = 2
         Product.gIsEvalPeriodExpired = False
         Product.LicenseType = "Standard"
@@ -196,12 +201,7 @@ Public Class MainWindowTests
         settings.Tables.Add(domains)
         settings.WriteXml(Product.ApplicationSettingsPath(Utilities.DOMAIN_SETTINGS_FILE_NAME))
         Dim description As String = "Sales lead " & Now.Ticks
-        Dim changeAlice As Action = Sub()
-                                        Dim directory As New DirectoryServices.DirectoryEntry("LDAP://" & Setting("SECURITY_AD_HOST", "localhost") & "/DC=example,DC=test", adUser, Setting("SECURITY_AD_PASSWORD", "Security#1"))
-                                        Dim alice As DirectoryServices.DirectoryEntry = New DirectoryServices.DirectorySearcher(directory, "(sAMAccountName=alice)").FindOne().GetDirectoryEntry()
-                                        alice.Properties("description").Value = description
-                                        alice.CommitChanges()
-                                    End Sub
+        Dim changeAlice As Action = Sub() ChangeDescription("alice", description)
 
         ' A snapshot, a change in the directory, and the snapshot that finds it.
         Dim user As New User(main, {Click(main, "CheckForChangesButton"), changeAlice, Click(main, "CheckForChangesButton")})

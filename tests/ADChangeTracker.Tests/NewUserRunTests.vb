@@ -1,4 +1,3 @@
-Imports System.DirectoryServices
 Imports System.Reflection
 Imports ADChangeTracker
 
@@ -11,12 +10,8 @@ Imports ADChangeTracker
 ''' </summary>
 Public Class NewUserRunTests
 
-    Private Shared Function Setting(ByVal name As String, ByVal fallback As String) As String
-        Return If(Environment.GetEnvironmentVariable(name), fallback)
-    End Function
-
-    Private Shared ReadOnly Password As String = Setting("SECURITY_AD_PASSWORD", "Security#1")
-    Private Shared ReadOnly Host As String = Setting("SECURITY_AD_HOST", "localhost")
+    Private Shared ReadOnly Password As String = MainWindowTests.Setting("SECURITY_AD_PASSWORD", "Security#1")
+    Private Shared ReadOnly Host As String = MainWindowTests.Setting("SECURITY_AD_HOST", "localhost")
 
     ''' <summary>A control of a window, by the window's field for it.</summary>
     Private Shared Function Part(ByVal owner As Object, ByVal name As String) As Object
@@ -121,9 +116,7 @@ Public Class NewUserRunTests
     ''' the given steps in its dialog, then the SQL Server and Finish) and the snapshot, then the steps.
     ''' </summary>
     Private Shared Function Run(ByVal inDomainDialog As IEnumerable(Of Func(Of Boolean)), ByVal ParamArray steps() As Func(Of Boolean)) As Player
-        Product.giEvalFlag = 2
-        Product.gIsEvalPeriodExpired = False
-        Product.LicenseType = "Standard"
+        MainWindowTests.LicensedMainWindow()
         IO.File.Delete(Product.ApplicationSettingsPath(Utilities.DOMAIN_SETTINGS_FILE_NAME))
         IO.File.Delete(Product.ApplicationSettingsPath(Utilities.OTHER_SERVER_SETTINGS_FILE_NAME))
         Dim wizard As New List(Of Func(Of Boolean)) From {
@@ -134,7 +127,7 @@ Public Class NewUserRunTests
                 If dialog Is Nothing Then Return False
                 Part(dialog, "txtSpecifiedDCName").Text = Host
                 Part(dialog, "chkConnectAs").Checked = True
-                Part(dialog, "txtUserName").Text = Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
+                Part(dialog, "txtUserName").Text = MainWindowTests.Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
                 Part(dialog, "txtPassword").Text = Password
                 Return True
             End Function}
@@ -145,10 +138,10 @@ Public Class NewUserRunTests
             Function()
                 Dim view As Control = Page("SqlSettingsView")
                 If view Is Nothing Then Return False
-                Part(view, "ServerNameTextBox").Text = Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330")
+                Part(view, "ServerNameTextBox").Text = MainWindowTests.Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330")
                 Part(view, "SqlAuthenticationRadio").PerformClick()
                 Part(view, "UserNameComboBox").Text = "sa"
-                Part(view, "PasswordValue").Text = Setting("SECURITY_SQL_PASSWORD", "Security#1")
+                Part(view, "PasswordValue").Text = MainWindowTests.Setting("SECURITY_SQL_PASSWORD", "Security#1")
                 Return Click(Part(Window("ConfigurationWizardForm"), "FinishButton"))
             End Function})
         wizard.AddRange(steps)
@@ -162,19 +155,11 @@ Public Class NewUserRunTests
 
     ''' <summary>Drops the product's database, so that a run starts with no history, as a new user's.</summary>
     Private Shared Sub DropDatabase()
-        Database.SQLServerName = Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330")
+        Database.SQLServerName = MainWindowTests.Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330")
         Database.SQLServerLoginName = "sa"
-        Database.SQLServerLoginAuth = Setting("SECURITY_SQL_PASSWORD", "Security#1")
+        Database.SQLServerLoginAuth = MainWindowTests.Setting("SECURITY_SQL_PASSWORD", "Security#1")
         Database.SQLAuthenticationType = Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL
         If Database.DoesDatabaseExist(Utilities.SQLDBName) Then Assert.True(Database.DeleteDataBase(Utilities.SQLDBName))
-    End Sub
-
-    ''' <summary>Gives Bob a new description, so that the next snapshot finds a change.</summary>
-    Private Shared Sub ChangeBob()
-        Dim root As New DirectoryEntry("LDAP://" & Host & "/DC=example,DC=test", Setting("SECURITY_AD_USER", "EXAMPLE\Administrator"), Password)
-        Dim bob As DirectoryEntry = New DirectorySearcher(root, "(sAMAccountName=bob)").FindOne().GetDirectoryEntry()
-        bob.Properties("description").Value = "Staff member " & Now.Ticks
-        bob.CommitChanges()
     End Sub
 
     <Fact>
@@ -214,7 +199,7 @@ Public Class NewUserRunTests
     Public Sub OpeningAHistoryInstanceShowsItsChangesWithNoErrorBox()
         DropDatabase()
         Run({}) ' the baseline
-        ChangeBob()
+        MainWindowTests.ChangeDescription("bob", "Staff member " & Now.Ticks)
         Dim rows As Integer = -1, emptyBuckets As Integer = -1
         Dim reports As frmChangeReports = Nothing
         Dim user As Player = Run({},
@@ -240,7 +225,7 @@ Public Class NewUserRunTests
     Public Sub DeletedHistoryInstanceLeavesTheTree()
         DropDatabase()
         Run({}) ' the baseline
-        ChangeBob()
+        MainWindowTests.ChangeDescription("bob", "Staff member " & Now.Ticks)
         Dim deleted As String = Nothing, left As Boolean = True, answered As String = ""
         Run({},
             Function() Main() IsNot Nothing AndAlso Click(Part(Main(), "ChangeHistoryManagerMenuItem")),
