@@ -21,7 +21,11 @@ source stubs/start-stand-ins.sh
 passed=0; failed=0
 for dll in tests/*/bin/*.Tests.dll; do
   xml=".run/$(basename "$dll" .dll).xml"
+  rm -f "$xml"
   stubs/desktop.sh mono bin/xunit.console.exe "$dll" -parallel none -xml "$xml"
+  # Mono can abort the whole runner while an LDAP reader thread is aborted (mono/mono#20181);
+  # then no results were written, and the project runs once more.
+  [ -f "$xml" ] || { echo "the runner ended without results; running $dll again"; stubs/desktop.sh mono bin/xunit.console.exe "$dll" -parallel none -xml "$xml"; }
   read -r p f < <(python3 -c "import sys,xml.etree.ElementTree as E;a=E.parse(sys.argv[1]).getroot().find('assembly');print(a.get('passed'),int(a.get('failed'))+int(a.get('errors') or 0))" "$xml" 2>/dev/null || echo "0 1")
   passed=$((passed + p)); failed=$((failed + f))
 done

@@ -215,7 +215,7 @@ Public Class NewUserRunTests
                 emptyBuckets = Nodes(Part(reports, "ReportTree").Nodes).Count(Function(n) n.ImageKey = "SchFolder" AndAlso n.Nodes.Count = 0)
                 Return True
             End Function)
-        Assert.True(rows > 0)
+        Assert.True(rows > 0, "rows: " & rows & ", seen: " & String.Join(" | ", user.Seen))
         ' The date folders without instances (Yesterday, Last Week, ...) are left out of the tree.
         Assert.Equal(0, emptyBuckets)
         Assert.Empty(user.Seen.Where(Function(s) s <> "TipsForm"))
