@@ -210,7 +210,8 @@ Public Class NewUserRunTests
                 Return instance IsNot Nothing AndAlso Post(Sub() instance.TreeView.SelectedNode = instance)
             End Function,
             Function()
-                If Main() Is Nothing OrElse Part(reports, "ReportTree").SelectedNode.ImageKey <> "clock" Then Return False
+                ' The grid is read once it shows rows; an error box instead is noted and the step waits on.
+                If Main() Is Nothing OrElse Part(reports, "ReportTree").SelectedNode.ImageKey <> "clock" OrElse Part(reports, "grdReportData").Rows.Count = 0 Then Return False
                 rows = Part(reports, "grdReportData").Rows.Count
                 emptyBuckets = Nodes(Part(reports, "ReportTree").Nodes).Count(Function(n) n.ImageKey = "SchFolder" AndAlso n.Nodes.Count = 0)
                 Return True
