@@ -263,6 +263,9 @@ Namespace Global.Pelvera.Windows.Application.UI
                                      End Sub)
             worker.IsBackground = True
             AddHandler dialog.Shown, Sub() worker.Start()
+            ' Mono ignores a close while another modal window is still the active one (work that ends before
+            ' the window manager has activated the dialog); the dialog then closes once it is activated.
+            AddHandler dialog.Activated, Sub() If _done Then dialog.Close()
             AddHandler dialog.FormClosing, Sub(s, e) e.Cancel = Not (_done OrElse _canCancel)
             _dialog = dialog
             dialog.ShowDialog(owner)
