@@ -125,7 +125,7 @@ Namespace Global.Pelvera.ReportViewer.Manager
             Return objSettings
         End Function
 
-        ''' <summary>Headers, then the column names and rows in equal columns, page after page; evaluation prints the capped rows only.</summary>
+        ''' <summary>Headers, then the column names and rows in equal columns, each cell wrapped whole, page after page; evaluation prints the capped rows only.</summary>
         Private Function PrintReport(ByVal objDocument As PrintDocument, ByVal blnSilent As Boolean) As Boolean
             Dim intRow As Integer = 0
             Dim intRows As Integer = If(blnIsEval, CInt(Math.Min(objTable.Rows.Count, lngEvalRecordCount)), objTable.Rows.Count)
@@ -136,13 +136,15 @@ Namespace Global.Pelvera.ReportViewer.Manager
                         e.Graphics.PageUnit = GraphicsUnit.Point
                         Dim rctBounds As New RectangleF(e.MarginBounds.Left * 0.72F, e.MarginBounds.Top * 0.72F, e.MarginBounds.Width * 0.72F, e.MarginBounds.Height * 0.72F)
                         Dim y As Single = rctBounds.Top, h As Single = objFont.GetHeight(e.Graphics) + 2
+                        ' A line is as tall as its tallest cell, wrapped in its column.
+                        Dim LineHeight = Function(values As IEnumerable(Of String)) values.Select(Function(v) e.Graphics.MeasureString(v, objFont, New SizeF(rctBounds.Width / Math.Max(1, values.Count()), rctBounds.Height)).Height + 2).Concat({h}).Max()
                         Dim DrawLine = Sub(values As IEnumerable(Of String))
-                                           Dim x As Single = rctBounds.Left, w As Single = rctBounds.Width / Math.Max(1, values.Count())
+                                           Dim x As Single = rctBounds.Left, w As Single = rctBounds.Width / Math.Max(1, values.Count()), lh As Single = LineHeight(values)
                                            For Each strValue As String In values
-                                               e.Graphics.DrawString(strValue, objFont, Brushes.Black, New RectangleF(x, y, w, h))
+                                               e.Graphics.DrawString(strValue, objFont, Brushes.Black, New RectangleF(x, y, w, lh))
                                                x += w
                                            Next
-                                           y += h
+                                           y += lh
                                        End Sub
                         If intRow = 0 Then
                             For Each objHeader In ReportHeaders
@@ -151,7 +153,9 @@ Namespace Global.Pelvera.ReportViewer.Manager
                             y += h
                         End If
                         DrawLine(objTable.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
-                        While intRow < intRows AndAlso y + h <= rctBounds.Bottom
+                        ' Each page takes at least one row, so that a row taller than a page still prints (cut at the foot).
+                        Dim intFirst As Integer = intRow
+                        While intRow < intRows AndAlso (intRow = intFirst OrElse y + LineHeight(objTable.Rows(intRow).ItemArray.Select(Function(v) v.ToString())) <= rctBounds.Bottom)
                             DrawLine(objTable.Rows(intRow).ItemArray.Select(Function(v) v.ToString()))
                             intRow += 1
                         End While

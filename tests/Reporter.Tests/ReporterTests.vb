@@ -18,6 +18,10 @@ Public Class ReporterTests
         Return t
     End Function
 
+    Private Shared Function Words(ByVal text As String) As List(Of String)
+        Return System.Text.RegularExpressions.Regex.Split(text, "[^A-Za-z0-9]+").Where(Function(w) w <> "").ToList()
+    End Function
+
     Private Shared Sub WriteSettings(ByVal fileName As String, ByVal ParamArray tables() As DataTable)
         Dim ds As New DataSet()
         ds.Tables.AddRange(tables)
@@ -43,7 +47,7 @@ Public Class ReporterTests
         Assert.True(Database.OpenSQLConnection(db, cn))
         If Database.DoesTableExistsInDatabase(cn, ch) Then Database.ExecuteQuery("DELETE FROM [" & ch & "]", cn) Else Database.ExecuteQuery("CREATE TABLE [" & ch & "]([Domain Name] nvarchar(25), [Host Name] nvarchar(255), [ReportGenerated Date] DateTime, [Object Name] nvarchar(255), [Object Path] nvarchar(4000), [Object Class] nvarchar(255), [Change Type] nvarchar(50),[Property Name] nvarchar(255),[Old Value] nvarchar(max),[New Value] nvarchar(max), [Change made by] nvarchar(255), [Change made on] DateTime)", cn)
         Dim cmd As New SqlCommand("INSERT INTO [" & ch & "] ([Object Name],[Object Path],[Object Class],[Change Type],[Property Name],[Old Value],[New Value],[Change made by],[Change made on]) VALUES (@n,@p,@c,@t,@pn,@o,@v,@by,@on)", cn)
-        Dim values() As Object = {"jdoe", "CN=jdoe,CN=Users,DC=example,DC=test", "user", "Modified", "description", "old text", "new text", "EXAMPLE\Administrator", Now}
+        Dim values() As Object = {"jdoe", "CN=jdoe,OU=Regional Sales Representatives,OU=Sales,DC=example,DC=test", "user", "Modified", "description", "old text", "new text, long enough to wrap in its column of the printed page", "EXAMPLE\Administrator", Now}
         For i As Integer = 0 To values.Length - 1
             cmd.Parameters.AddWithValue("@" & "n p c t pn o v by on".Split(" "c)(i), values(i))
         Next
@@ -74,20 +78,35 @@ Public Class ReporterTests
             Else
                 text = File.ReadAllText(files(0))
             End If
-            Assert.Contains("CN=jdoe,CN=Users,DC=example,DC=test", text)
-            Assert.Contains("new text", text)
+            Assert.Contains(CStr(values(1)), text)
+            Assert.Contains(CStr(values(6)), text)
         Next
         Dim mail As String = Directory.GetFiles(Env("SECURITY_SMTP_MAIL", "/tmp/security-mail"), "*.eml").Select(Function(f) File.ReadAllText(f)).Single(Function(m) m.Contains(subject))
         Assert.Contains("admin@example.test", mail)
         Assert.Contains("filename=""Active Directory - Auditing(example.test).CSV""", mail)
         ' cups-pdf writes the printed pages to ~/PDF of the printing user a moment after the job is queued (Mono names every job "Untitled").
         Dim pdfDir As String = Env("SECURITY_PDF_DIR", Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"))
-        Dim printed As Func(Of Boolean) = Function() Directory.Exists(pdfDir) AndAlso Directory.GetFiles(pdfDir, "*.pdf").Any(Function(f) File.GetLastWriteTime(f) >= started)
+        ' The words of the printed page (pdftotext), with the hyphens that wrap words across lines taken out.
+        Dim printed As Func(Of List(Of String)) = Function()
+                                                      Dim pdf As String = If(Directory.Exists(pdfDir), Directory.GetFiles(pdfDir, "*.pdf").Where(Function(f) File.GetLastWriteTime(f) >= started).OrderBy(Function(f) File.GetLastWriteTime(f)).LastOrDefault(), Nothing)
+                                                      If pdf Is Nothing Then Return New List(Of String)
+                                                      Dim pdftotext As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                                                      Return Words(pdftotext.StandardOutput.ReadToEnd().Replace("-" & vbLf, ""))
+                                                  End Function
         For i As Integer = 1 To 100
-            If printed() Then Exit For
+            If printed().Contains("Report") Then Exit For
             Threading.Thread.Sleep(300)
         Next
-        Assert.True(printed(), "no PDF printed into " & pdfDir)
+        Dim page As List(Of String) = printed()
+        Assert.True(page.Contains("Report"), "no PDF printed into " & pdfDir)
+        ' Each cell is printed whole, wrapped in its column: the long path's and value's words all stand, in order.
+        For Each cell As String In {CStr(values(1)), CStr(values(6))}
+            Dim at As Integer = 0
+            For Each word As String In Words(cell)
+                at = page.IndexOf(word, at) + 1
+                Assert.True(at > 0, "'" & word & "' of '" & cell & "' is not printed: " & String.Join(" ", page))
+            Next
+        Next
     End Sub
 
 End Class
