@@ -33,5 +33,8 @@ mkdir -p "$(dirname "$services")"
 grep -q "^ADCT Listener Service	" "$services" 2>/dev/null ||
   printf 'ADCT Listener Service\tADCT Listener Service\t%s\t{5F03ABC9-24D9-45DE-A70E-AEA509B3864C}\n' "$root/bin/ADCTListenerService.exe" >> "$services"
 export PATH="$root/stubs/ServiceControl:$PATH"
+# the help viewer: Debian's xchm for Mono's Help.ShowHelp, and the hh.exe stand-in on the PATH that opens a page in it;
+# without wxWidgets' MIME table xchm takes .htm pages as HTML (shared-mime-info's last word on .htm is XHTML, shown as text)
+export MONO_HELP_VIEWER=xchm wx_filesys_no_mimetypesmanager=1 PATH="$root/stubs/HtmlHelp:$PATH"
 export SECURITY_SMTP_MAIL="$root/.run/mail"
 export LD_LIBRARY_PATH="$root/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
