@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds Security and runs its tests on a clean checkout: installs what it lacks (Debian's
-# mono-complete, xvfb, openbox, cups, printer-driver-cups-pdf), builds Security.sln, starts the
+# mono-complete, xvfb, openbox, cups, printer-driver-cups-pdf, fp-utils, xchm), builds Security.sln, starts the
 # stand-ins the tests talk to, runs every tests/*/bin/*.Tests.dll with xunit.runner.console under
 # Mono on the desktop stand-in (stubs/desktop.sh: Xvfb and openbox), and ends with
 # "N passed, N failed". The runner is copied beside the programs in bin/, so that the tests, like
@@ -8,8 +8,8 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v openbox >/dev/null || ! command -v cupsd >/dev/null; then
-  apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q mono-complete xvfb openbox cups printer-driver-cups-pdf >/dev/null || exit 1
+if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v openbox >/dev/null || ! command -v cupsd >/dev/null || ! command -v chmcmd >/dev/null || ! command -v xchm >/dev/null; then
+  apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q mono-complete xvfb openbox cups printer-driver-cups-pdf fp-utils xchm >/dev/null || exit 1
 fi
 dotnet build Security.sln -nologo -v q -clp:ErrorsOnly || exit 1
 mkdir -p .run

@@ -163,6 +163,18 @@ Public Class MainWindowTests
     End Function
 
     <Fact>
+    Public Sub HelpContentsOpensTheHelpDocumentInTheViewer()
+        Dim main As mdiADCTracker = LicensedMainWindow()
+        Dim user As New User(main, {Click(main, "ContentsToolStripMenuItem")})
+        Application.Run(main)
+        Assert.Empty(user.Errors)
+        Assert.DoesNotContain("MessageBoxForm", user.Seen)
+        Dim viewer As Process = Process.GetProcessesByName("xchm").FirstOrDefault(Function(p) IO.File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(Product.ProgramFilePath("ADChangeTracker.chm")))
+        Assert.NotNull(viewer)
+        viewer.Kill()
+    End Sub
+
+    <Fact>
     Public Sub ServiceControllerStartsRestartsAndStopsTheListener()
         Dim main As mdiADCTracker = LicensedMainWindow()
         Dim statuses As New List(Of String)
