@@ -24,6 +24,8 @@ if ! lpstat -p PDF >/dev/null 2>&1; then
   lpadmin -p PDF -v cups-pdf:/ -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd -E 2>/dev/null && lpadmin -d PDF
 fi
 bash "$root/stubs/samba/start.sh" || return 1 2>/dev/null || exit 1
+# the domain controller's Security log, for the event log stand-in (stubs/EventLog): the DC's JSON audit lines
+export SECURITY_AD_AUDIT_LOG="${SECURITY_AD_DIR:-$root/.run/samba}/samba.log"
 bash "$root/stubs/netapi32/build.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/user32/build.sh" || return 1 2>/dev/null || exit 1
 # the listener service, entered as its installer enters it (ProjectInstaller's name, the product code that the

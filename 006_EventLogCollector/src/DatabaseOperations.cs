@@ -92,11 +92,11 @@ namespace EventLogCollector
                     {
                         // SQL login puts the user name and password into the connection string.
                         // The Windows branch below uses the process identity and needs neither.
-                        strConn = "Data Source=" + _sqlServerName + ";Initial catalog=" + mstrDbName + ";" + "MultipleActiveResultSets=TRUE;Persist Security Info=True; ASYNC=TRUE;uid=" + mstrUsrName + ";pwd=" + mstrPwd + "";
+                        strConn = "Data Source=" + _sqlServerName + ";Initial catalog=" + mstrDbName + ";" + "MultipleActiveResultSets=TRUE;Persist Security Info=True;uid=" + mstrUsrName + ";pwd=" + mstrPwd + "";
                     }
                     else if (_authenticationMode == SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeWindows)
                     {
-                        strConn = "Data Source=" + _sqlServerName + ";Initial catalog=" + mstrDbName + ";" + "MultipleActiveResultSets= TRUE;Asynchronous Processing = TRUE;Integrated Security=True";
+                        strConn = "Data Source=" + _sqlServerName + ";Initial catalog=" + mstrDbName + ";" + "MultipleActiveResultSets= TRUE;Integrated Security=True";
                     }
                 }
 

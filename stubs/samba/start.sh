@@ -29,6 +29,8 @@ else
     sed -i '/^\[global\]/a\	ldap server require strong auth = no' "$CONF"
     touch "$DIR/provisioned"
   fi
+  # the DC's audit of directory, group and password changes, as JSON lines in samba.log (the event log stand-in reads them)
+  grep -q dsdb_json_audit "$CONF" || sed -i '/^\[global\]/a\	log level = 1 dsdb_json_audit:5 dsdb_group_json_audit:5 dsdb_password_json_audit:5' "$CONF"
   setsid samba -s "$CONF" -i -M single > "$DIR/samba.log" 2>&1 < /dev/null &
   echo $! > "$DIR/samba.pid"
   for i in $(seq 60); do ask && break; sleep 1; done
