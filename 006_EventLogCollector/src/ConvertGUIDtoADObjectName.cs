@@ -196,6 +196,8 @@ namespace EventLogCollector
                 else
                     RootDSE = new DirectoryEntry("LDAP://" + strHostName + "/RootDSE", strUserName, strPassword,
                         AuthenticationTypes.Secure | AuthenticationTypes.FastBind);
+                // Mono reads the rootDSE at the server's empty DN and takes "RootDSE" for a DN.
+                if (Type.GetType("Mono.Runtime") != null) RootDSE.Path = "LDAP://" + strHostName + "/";
 
                 // Naming Context of Domain Schema
                 schemaNamingContext = (string)RootDSE.Properties[schemaNamingContext].Value;

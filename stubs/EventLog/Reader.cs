@@ -54,7 +54,8 @@ namespace System.Diagnostics.Eventing.Reader
                 IntPtr p = Marshal.SecureStringToGlobalAllocUnicode(password);
                 try { text = Marshal.PtrToStringUni(p); } finally { Marshal.ZeroFreeGlobalAllocUnicode(p); }
             }
-            Log = new SecurityLog(path, string.IsNullOrEmpty(domain) ? user : domain + "\\" + user, text ?? string.Empty);
+            // bound as user@domain, which the DC takes for the DNS and the NetBIOS name of the domain alike
+            Log = new SecurityLog(path, string.IsNullOrEmpty(domain) ? user : user + "@" + domain, text ?? string.Empty);
         }
 
         public void Dispose() { Log.Dispose(); }

@@ -281,7 +281,7 @@ namespace System.Diagnostics.Eventing.Reader
             var access = new Dictionary<string, string>(data);
             access["ObjectServer"] = "DS";
             access["ObjectType"] = "%{" + SchemaOf(cls, "schemaIDGUID") + "}";
-            access["ObjectName"] = "%" + data["ObjectGUID"];
+            access["ObjectName"] = data["ObjectGUID"] == null ? null : "%" + data["ObjectGUID"];
             access["OperationType"] = "Object Access";
             access["HandleId"] = "0x0";
             access["AccessList"] = "%%7685\r\n\t\t\t\t";

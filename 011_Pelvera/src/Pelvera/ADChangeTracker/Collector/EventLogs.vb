@@ -144,7 +144,9 @@ Public Class EventLogs
             If Not Database.OpenSQLConnection(SQLDBName, conn, "OnEventLogRecordWritten", "") Then Exit Sub
 
             Dim values As List(Of String) = record.Properties.Select(Function(p) Convert.ToString(p.Value)).ToList()
-            Dim changeMadeBy As String = If(values.Count > 2, values(2) & "\" & values(1), "")
+            ' The acting account is the event's subject, named in its data (at (1) and (2) only in 4662).
+            Dim data As Dictionary(Of String, String) = XElement.Parse(record.ToXml()).Descendants().Where(Function(d) d.Name.LocalName = "Data").ToDictionary(Function(d) d.@Name, Function(d) d.Value)
+            Dim changeMadeBy As String = If(data.ContainsKey("SubjectUserName"), data("SubjectDomainName") & "\" & data("SubjectUserName"), "")
             Dim objectType As String = "", objectPath As String = ""
             Dim propertyNames As New List(Of String)
             With host
