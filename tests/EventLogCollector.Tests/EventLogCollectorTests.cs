@@ -68,6 +68,60 @@ namespace EventLogCollector.Tests
         }
 
         [Fact]
+        public async Task CollectAuditingDataReadsADescriptionChangeFromTheDomainControllersSecurityLog()
+        {
+            string server = Environment.GetEnvironmentVariable("SECURITY_SQL_SERVER") ?? "127.0.0.1,14330";
+            string host = Environment.GetEnvironmentVariable("SECURITY_AD_HOST") ?? "localhost";
+            string user = Environment.GetEnvironmentVariable("SECURITY_AD_USER") ?? "EXAMPLE\\Administrator";
+            string password = Environment.GetEnvironmentVariable("SECURITY_AD_PASSWORD") ?? "Security#1";
+            string database = "EventLogCollectorTests" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            string login = "Data Source=" + server + ";User ID=sa;Password=Security#1;MultipleActiveResultSets=True;Initial Catalog=";
+            using (var master = new SqlConnection(login + "master"))
+            {
+                master.Open();
+                new SqlCommand("CREATE DATABASE [" + database + "]", master).ExecuteNonQuery();
+            }
+            try
+            {
+                // An administrator changes Bob's description, which the DC records as 5136 (value added).
+                string description = "Collected " + DateTime.Now.Ticks;
+                var ldapmodify = new System.Diagnostics.ProcessStartInfo("ldapmodify", "-x -H ldap://" + host + " -D \"" + user.Replace("\\", "\\\\") + "\" -w \"" + password + "\"") { UseShellExecute = false, RedirectStandardInput = true };
+                using (var process = System.Diagnostics.Process.Start(ldapmodify))
+                {
+                    process.StandardInput.Write("dn: CN=Bob Brown,OU=Staff,DC=example,DC=test\nchangetype: modify\nreplace: description\ndescription: " + description + "\n");
+                    process.StandardInput.Close();
+                    process.WaitForExit();
+                    Assert.Equal(0, process.ExitCode);
+                }
+                var task = new TaskInfo { DomainName = "EXAMPLE", HostName = host, DomainControllerName = host, UserName = user, Password = password, DateRange = "Last hour",
+                    StartDate = DateTime.Now.ToString(), EndDate = DateTime.Now.ToString(), lstEventId = new[] { "5136" } };
+                await new CollectAuditingData(server, SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL, "sa", "Security#1", "", database).CollectAuditingDataAsync(new List<TaskInfo> { task });
+
+                List<string> tables = await new DatabaseOperations().GetTableName("ADEvents", "EXAMPLE", host);
+                using (var con = new SqlConnection(login + database))
+                {
+                    con.Open();
+                    var read = new SqlCommand("SELECT g.[Event ID], a.[Change made by], a.[Change Type], a.[Object Path] FROM [" + tables[0] + "] g JOIN [" + tables[1] + "] a ON a.[Event Record ID] = g.[Event Record ID] WHERE a.[Property Name] = 'description' AND a.[New Value] = @value", con);
+                    read.Parameters.AddWithValue("@value", description);
+                    using (var reader = read.ExecuteReader())
+                    {
+                        Assert.True(reader.Read());
+                        Assert.Equal(new object[] { "5136", "EXAMPLE\\Administrator", "Modified (Value Added)", "CN=Bob Brown,OU=Staff,DC=example,DC=test" }, Enumerable.Range(0, 4).Select(reader.GetValue));
+                    }
+                }
+            }
+            finally
+            {
+                SqlConnection.ClearAllPools();
+                using (var master = new SqlConnection(login + "master"))
+                {
+                    master.Open();
+                    new SqlCommand("DROP DATABASE [" + database + "]", master).ExecuteNonQuery();
+                }
+            }
+        }
+
+        [Fact]
         public async Task DatabaseOperationsCreateBothTablesAndBulkCopyTheRows()
         {
             string server = Environment.GetEnvironmentVariable("SECURITY_SQL_SERVER") ?? "127.0.0.1,14330";
