@@ -26,6 +26,9 @@ fi
 bash "$root/stubs/samba/start.sh" || return 1 2>/dev/null || exit 1
 # the domain controller's Security log, for the event log stand-in (stubs/EventLog): the DC's JSON audit lines
 export SECURITY_AD_AUDIT_LOG="${SECURITY_AD_DIR:-$root/.run/samba}/samba.log"
+# the Group Policy Management Console stand-in (stubs/Com): the DC's sysvol folder and the Windows user it runs as
+export SECURITY_GPMC_SYSVOL=${SECURITY_GPMC_SYSVOL:-${SECURITY_AD_DIR:-$root/.run/samba}/state/sysvol} SECURITY_GPMC_PASSWORD=${SECURITY_GPMC_PASSWORD:-${SECURITY_AD_PASSWORD:-Security#1}}
+export SECURITY_GPMC_USER=${SECURITY_GPMC_USER:-${SECURITY_AD_DOMAIN:-EXAMPLE}\\Administrator}
 bash "$root/stubs/netapi32/build.sh" || return 1 2>/dev/null || exit 1
 bash "$root/stubs/user32/build.sh" || return 1 2>/dev/null || exit 1
 # the listener service, entered as its installer enters it (ProjectInstaller's name, the product code that the

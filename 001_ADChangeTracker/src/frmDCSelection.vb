@@ -938,14 +938,13 @@ Public Class frmDCSelection
     ''' Returns: Nothing
     ''' -----------------------------------------------------------------------------
     Private Sub IncludeGpoCheckBox_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles IncludeGpoCheckBox.CheckedChanged
-        ' Creating an instance of GPMGMTLib.GPM by its CLSID fails when the GPMC components are
+        ' Creating an instance of GPMGMTLib.GPM by its ProgID fails when the GPMC components are
         ' not registered on this machine. The checkbox stays checked after the warning.
         If IncludeGpoCheckBox.Checked Then
             Dim obj As GPMGMTLib.GPM
             Try
                 'To find out whether the GPMC components were installed in the system
-                Dim cls As Guid = New Guid("F5694708-88FE-4B35-BABF-E56162D5FBC8")
-                obj = Activator.CreateInstance(Type.GetTypeFromCLSID(cls))
+                obj = CreateObject("GPMgmt.GPM")
                 obj = Nothing
             Catch ex As Exception
                 'Prompt the user to install Group Policy Management Console

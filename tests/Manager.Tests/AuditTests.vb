@@ -108,6 +108,84 @@ Public Class AuditTests
         Assert.Empty(Query("SELECT * FROM [ADCT_Listener_Logs] WHERE [Domain Name]='events.test'").Rows)
     End Sub
 
+    ''' <summary>Runs samba-tool against the DC (by address: it finds no DC by a host name), whose smb.conf lies two
+    ''' folders above the sysvol the GPMC stand-in reads.</summary>
+    Private Shared Function SambaTool(ByVal arguments As String) As String
+        Dim conf As String = Path.Combine(Setting("SECURITY_GPMC_SYSVOL", ""), "..", "..", "etc", "smb.conf")
+        Dim address As String = Net.Dns.GetHostAddresses(Host).First(Function(a) a.AddressFamily = Net.Sockets.AddressFamily.InterNetwork).ToString()
+        Using tool As Process = Process.Start(New ProcessStartInfo("samba-tool", arguments & " -H ldap://" & address & " -U """ & User & "%" & Password & """ -s """ & conf & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim output As String = tool.StandardOutput.ReadToEnd() & tool.StandardError.ReadToEnd()
+            tool.WaitForExit()
+            Assert.True(tool.ExitCode = 0, output)
+            Return output
+        End Using
+    End Function
+
+    ''' <summary>Creates a GPO with samba-tool and returns its ID.</summary>
+    Private Shared Function CreateGpo(ByVal name As String) As String
+        Return Text.RegularExpressions.Regex.Match(SambaTool("gpo create """ & name & """"), "\{[0-9A-F-]+\}").Value
+    End Function
+
+    ''' <summary>A snapshot with GPO tracking on (and a small AD scope), as Track Changes takes it; returns the GPO changes found.</summary>
+    Private Shared Function CollectWithGpos() As DataRow()
+        Dim audit As New Audit() With {.DomainName = "gpo.test", .HostName = Host, .UserName = User, .Password = Password,
+            .AuditingScope = {"OU=Sales," & BaseDN}, .IncludeSubContainers = {True}, .IncludeGPOAuditing = True}
+        audit.Collect(Sub(title, detail) Return)
+        ' The first snapshot only backs the GPOs up: the change table comes with the second.
+        Dim changes As DataTable = Query("SELECT * FROM [gpo.test-ADCT_GPOCH]")
+        Return If(changes Is Nothing, {}, changes.Rows.Cast(Of DataRow).ToArray())
+    End Function
+
+    <Fact>
+    Public Sub FirstGpoSnapshotBacksUpEachGpoOfTheDomain()
+        Dim backups As String = Path.Combine(Product.ApplicationSettingsPath("GPOs Backup"), "gpo.test")
+        If Directory.Exists(backups) Then Directory.Delete(backups, True)
+        CollectWithGpos()
+        Dim backedUp = Directory.GetDirectories(backups).Select(Function(d) XElement.Load(Path.Combine(d, "Backup.xml")).@GPODisplayName)
+        Assert.Contains("Default Domain Policy", backedUp)
+        Assert.Contains("Default Domain Controllers Policy", backedUp)
+    End Sub
+
+    <Fact>
+    Public Sub GpoCreatedSinceTheLastSnapshotIsReportedAdded()
+        CollectWithGpos()
+        Dim id As String = CreateGpo("Added policy " & Now.Ticks)
+        Try
+            Dim added As DataRow = Assert.Single(CollectWithGpos(), Function(r) r("Object Path").ToString().StartsWith("CN=" & id & ",", StringComparison.OrdinalIgnoreCase))
+            Assert.Equal("Added", added("Change Type"))
+            Assert.StartsWith("Added policy ", added("Object Name").ToString())
+        Finally
+            SambaTool("gpo del " & id)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ChangedGpoSettingIsReportedModifiedWithItsOldAndNewValue()
+        Dim id As String = CreateGpo("Modified policy " & Now.Ticks)
+        Try
+            SambaTool("gpo manage security set " & id & " MaxTicketAge 10")
+            CollectWithGpos()
+            SambaTool("gpo manage security set " & id & " MaxTicketAge 12")
+            Dim changed As DataRow = Assert.Single(CollectWithGpos(), Function(r) r("Property Name").ToString() = "MaxTicketAge")
+            Assert.Equal("Modified ( Value Changed)", changed("Change Type"))
+            Assert.EndsWith("/Kerberos Policy", changed("Category").ToString())
+            Assert.Equal("10", changed("Old Value"))
+            Assert.Equal("12", changed("New Value"))
+        Finally
+            SambaTool("gpo del " & id)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeletedGpoIsReportedDeleted()
+        Dim name As String = "Deleted policy " & Now.Ticks
+        Dim id As String = CreateGpo(name)
+        CollectWithGpos()
+        SambaTool("gpo del " & id)
+        Dim deleted As DataRow = Assert.Single(CollectWithGpos(), Function(r) r("Object Name").ToString() = name)
+        Assert.Equal("Deleted", deleted("Change Type"))
+    End Sub
+
     <Fact>
     Public Sub CompareReportsAddedAndDeletedObjectsOnce()
         Const domain As String = "compare.test"

@@ -4,11 +4,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 
 Namespace GPMGMTLib
-''' <summary>
-''' TypeIdentifier lets this enum match the same type declared by other assemblies, so the scope
-''' GUID and name must stay as they are.
-''' </summary>
-<System.Runtime.InteropServices.TypeIdentifier("c2f48cc2-305b-4672-baa7-76a57738f48a", "GPMGMTLib.GPMReportType")> _
 Public Enum GPMReportType As Integer
     ''' <summary>
     ''' GenerateReport receives these values as raw integers, so they must match the COM type
@@ -23,7 +18,6 @@ End Namespace
 Namespace GPMGMTLib
 ' Interface: IGPMBackup 
 <System.Runtime.InteropServices.ComImport(), _
- System.Runtime.InteropServices.TypeIdentifier(), _
  System.Runtime.InteropServices.Guid("D8A16A35-3B0D-416B-8D02-4DF6F95A7119")> _
 Public Interface IGPMBackup
     ' Properties 
@@ -47,8 +41,7 @@ Namespace GPMGMTLib
 ''' The GUID must match the COM interface, or casting a GPMC object to IGPMGPO fails.
 ''' </summary>
 <System.Runtime.InteropServices.ComImport(), _
- System.Runtime.InteropServices.Guid("58CC4352-1CA3-48E5-9864-1DA4D6E0D60F"), _
- System.Runtime.InteropServices.TypeIdentifier()> _
+ System.Runtime.InteropServices.Guid("58CC4352-1CA3-48E5-9864-1DA4D6E0D60F")> _
 Public Interface IGPMGPO
     ' Properties 
     <System.Runtime.InteropServices.DispId(1)> Property DisplayName() As String

@@ -117,10 +117,9 @@ Public Class GroupPolicy
         Dim strFolderName, strFile As String
         Try
             Dim gpmgmt As GPMGMTLib.GPM
-            ' The same CLSID is used in GetGPOCollections for both live and backup searches. Keep
+            ' The same ProgID is used in GetGPOCollections for both live and backup searches. Keep
             ' all three in sync.
-            Dim guidGPM As New Guid("F5694708-88FE-4B35-BABF-E56162D5FBC8")
-            gpmgmt = Activator.CreateInstance(Type.GetTypeFromCLSID(guidGPM))
+            gpmgmt = CreateObject("GPMgmt.GPM")
             Dim dom As GPMGMTLib.GPMDomain = gpmgmt.GetDomain(_DomainControllerName, _Host_Name, 0)
             Dim gpoSearchCriteria As GPMGMTLib.GPMSearchCriteria = gpmgmt.CreateSearchCriteria()
             Dim gpoCollection As GPMGMTLib.GPMGPOCollection = dom.SearchGPOs(gpoSearchCriteria)
@@ -210,8 +209,7 @@ Public Class GroupPolicy
         Dim dom As GPMGMTLib.GPMDomain
         Dim gpmgmt As GPMGMTLib.GPM
         Try
-            Dim guidGPM As New Guid("F5694708-88FE-4B35-BABF-E56162D5FBC8")
-            gpmgmt = Activator.CreateInstance(Type.GetTypeFromCLSID(guidGPM))
+            gpmgmt = CreateObject("GPMgmt.GPM")
             dom = gpmgmt.GetDomain(DName, Hname, 0)
             gpoSearchCriteria = gpmgmt.CreateSearchCriteria()
             gpoCollection = dom.SearchGPOs(gpoSearchCriteria)
@@ -228,8 +226,7 @@ Public Class GroupPolicy
     Private Function GetGPOCollections(ByVal sourceType As DomainGroupPolicySourceType, ByVal srcLocation As String) As GPMGMTLib.GPMBackupCollection
         Try
             Dim gpmgmt As GPMGMTLib.GPM
-            Dim guidGPM As New Guid("F5694708-88FE-4B35-BABF-E56162D5FBC8")
-            gpmgmt = Activator.CreateInstance(Type.GetTypeFromCLSID(guidGPM))
+            gpmgmt = CreateObject("GPMgmt.GPM")
             Dim gpoBackupDir As GPMGMTLib.GPMBackupDir = gpmgmt.GetBackupDir(srcLocation)
             Dim gpoSearchCriteria As GPMGMTLib.GPMSearchCriteria = gpmgmt.CreateSearchCriteria()
             Dim gpoBackupCollection As GPMGMTLib.GPMBackupCollection = gpoBackupDir.SearchBackups(gpoSearchCriteria)
