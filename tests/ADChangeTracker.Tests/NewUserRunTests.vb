@@ -169,6 +169,16 @@ Public Class NewUserRunTests
     End Sub
 
     <Fact>
+    Public Sub TickingIncludeGpoShowsNoGpmcMessage()
+        Dim user As Player = Run({Function()
+                                      If Window("frmDCSelection") Is Nothing Then Return False
+                                      Part(Window("frmDCSelection"), "IncludeGpoCheckBox").Checked = True
+                                      Return True
+                                  End Function})
+        Assert.DoesNotContain(user.Seen, Function(s) s.StartsWith("In order to track GPO changes"))
+    End Sub
+
+    <Fact>
     Public Sub SavedTrackingScopeIsShownWhenTheDialogReopens()
         Dim shown As New List(Of String)
         Run({Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "ChangeScopeButton")),
