@@ -182,8 +182,12 @@ Public Class AuditTests
         Dim id As String = CreateGpo(name)
         CollectWithGpos()
         SambaTool("gpo del " & id)
+        Dim history As Func(Of Integer) = Function() Query("SELECT * FROM [ADCT_TS] WHERE [Domain Name]='gpo.test'").Rows.Count
+        Dim entries As Integer = history()
         Dim deleted As DataRow = Assert.Single(CollectWithGpos(), Function(r) r("Object Name").ToString() = name)
         Assert.Equal("Deleted", deleted("Change Type"))
+        ' No AD change lies in the scope: the GPO change alone makes the history entry that the GPO reports list.
+        Assert.Equal(entries + 1, history())
     End Sub
 
     <Fact>

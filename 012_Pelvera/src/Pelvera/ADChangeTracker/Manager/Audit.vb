@@ -1345,6 +1345,12 @@ Public Class Audit
 
                 End If
 
+                ' GPO changes with no AD change (the policies lie outside the tracking scope) get their history
+                ' entry here, as the AD pass gives one only when ADCT_CH has rows.
+                If Pelvera.ADChangeTracker.Common.Database.HasData(Utilities.SQLDBName, GetTableName(_DomainName, "ADCT_GPOCH")) AndAlso Not Pelvera.ADChangeTracker.Common.Database.HasData(Utilities.SQLDBName, GetTableName(_DomainName, "ADCT_CH")) Then
+                    UpdateHistoryTable(ReportCDate)
+                End If
+
                 GPOSnapShot.CollectGPOSnapShot(eventHandler, mVariables.GPOActionToPerform.BackupGPO, ReportCDate, BackupPath_GPO)
 
                 GPOSnapShot = Nothing
