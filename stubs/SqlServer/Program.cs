@@ -183,7 +183,7 @@ class Conn
         catch (Exception e) { Console.Error.WriteLine(e); }
         finally
         {
-            lock (Server.Gate) if (Tx != 0) try { Run1(Server.Get(TxDb), "ROLLBACK"); } catch { }
+            lock (Server.Gate) if (Tx != 0) try { Run1(Server.Get(TxDb), "ROLLBACK"); } catch { } finally { Monitor.PulseAll(Server.Gate); }
             tc.Close();
         }
     }
@@ -363,7 +363,10 @@ class Conn
         if (req == 5)
         {
             if (Tx != 0) throw new SqlErr(3902, "Nested transactions are not supported.");
-            Run1(Server.Get(Db), "BEGIN");
+            // another connection's transaction on this database: wait for its end, as SQL Server's locks make it wait
+            var con = Server.Get(Db);
+            while (SQLitePCL.raw.sqlite3_get_autocommit(con.Handle) == 0 && Monitor.Wait(Server.Gate, 30000)) { }
+            Run1(con, "BEGIN");
             Tx = Interlocked.Increment(ref txCounter); TxDb = Db;
             w.EnvBytes(8, BitConverter.GetBytes(Tx), Array.Empty<byte>());
         }
@@ -372,7 +375,7 @@ class Conn
             if (Tx == 0) throw new SqlErr(3902, "The COMMIT TRANSACTION request has no corresponding BEGIN TRANSACTION.");
             var old = BitConverter.GetBytes(Tx); Tx = 0;
             try { Run1(Server.Get(TxDb), req == 7 ? "COMMIT" : "ROLLBACK"); }
-            finally { w.EnvBytes(req == 7 ? 9 : 10, Array.Empty<byte>(), old); }
+            finally { w.EnvBytes(req == 7 ? 9 : 10, Array.Empty<byte>(), old); Monitor.PulseAll(Server.Gate); }
         }
         else throw new SqlErr(4002, $"Transaction manager request {req} is not supported.");
         w.Done(0xFD, 0, 0);
