@@ -75,6 +75,8 @@ Public Class AuditTests
         bobPath = bob.Properties("distinguishedName").Value.ToString()
         bob.Properties("description").Value = newDescription
         bob.CommitChanges()
+        ' The second snapshot comes later than the change, so that the time of the one is not the time of the other.
+        Threading.Thread.Sleep(2000)
         If collectEventLog Then
             ' What the listener service stores for the DC's event 4662 of that change.
             Dim cn As SqlClient.SqlConnection = Nothing
@@ -96,6 +98,9 @@ Public Class AuditTests
         Assert.Equal("Modified", change("Change Type"))
         Assert.Equal(oldDescription, change("Old Value"))
         Assert.Equal(newDescription, change("New Value"))
+        ' Changed on: when the directory changed Bob (whenChanged, UTC), not when the snapshot ran.
+        Dim whenChanged As Object = New DirectorySearcher(New DirectoryEntry("LDAP://" & Host & "/" & BaseDN, User, Password), "(sAMAccountName=bob)").FindOne().Properties("whenChanged")(0)
+        Assert.Equal(If(TypeOf whenChanged Is String, DateTime.ParseExact(CStr(whenChanged), "yyyyMMddHHmmss.0Z", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AdjustToUniversal), whenChanged), change("Change made on"))
         ' The first run takes the baseline; the second finds the change and keeps the history row.
         Assert.Equal(1, Query("SELECT * FROM [ADCT_TS] WHERE [Domain Name]='example.test'").Rows.Count)
     End Sub

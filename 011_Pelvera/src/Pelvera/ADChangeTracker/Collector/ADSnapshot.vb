@@ -501,6 +501,9 @@ Namespace Pelvera.ADChangeTracker.Collector
                                 ' Attributes not in the multi-valued lists are concatenated with
                                 ' no separator.
                                 For Each value As Object In objResult.Properties(strProp)
+                                    ' Mono hands whenChanged and whenCreated back as their GeneralizedTime text, where
+                                    ' .NET gives the DateTime (UTC).
+                                    If TypeOf value Is String AndAlso (String.Compare(strProp, "whenChanged", True) = 0 OrElse String.Compare(strProp, "whenCreated", True) = 0) Then value = DateTime.ParseExact(CStr(value), "yyyyMMddHHmmss.0Z", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal)
                                     stbConcatenatedValue.Append(value.ToString)
                                 Next
 
