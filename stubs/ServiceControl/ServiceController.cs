@@ -126,6 +126,9 @@ namespace System.ServiceProcess
         /// <summary>The host: ServiceControl.exe "service name" [start arguments] runs the service until it is stopped.</summary>
         static void Main(string[] args)
         {
+            // A service has no console: what it writes there goes nowhere (the starter has let go of the host's pipes).
+            Console.SetOut(TextWriter.Null);
+            Console.SetError(TextWriter.Null);
             var controller = new ServiceController(args[0]);
             string stateFile = controller.StateFile;
             Type type = Assembly.LoadFrom(controller.Entry()[2]).GetTypes().First(t => !t.IsAbstract && IsService(t));

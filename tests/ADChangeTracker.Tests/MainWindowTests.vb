@@ -207,6 +207,9 @@ Public Class MainWindowTests
         Dim writer As Type = Program.GetType("ADChangeTracker.Configuration.SettingsXmlWriter")
         Assert.True(writer.GetMethod("WriteSQLServerSettingstoXML").Invoke(Nothing, {Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330"), Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL, "sa", Setting("SECURITY_SQL_PASSWORD", "Security#1")}))
         IO.File.Delete(Product.ApplicationSettingsPath(Utilities.DOMAIN_SETTINGS_FILE_NAME))
+        ' Another test's snapshot (of a narrower scope) may have left its highest USN: without it, the first snapshot here is
+        ' a baseline of the whole domain.
+        IO.File.Delete(Product.ApplicationSettingsPath(Utilities.USN_SETTINGS_FILE_NAME))
         Dim domains As DataTable = Utilities.GetDomainServerSettingsFromXML()
         domains.Rows.Add("example.test", Setting("SECURITY_AD_HOST", "localhost"), "", adUser, Nothing, Nothing, 0, 0, True, Now, Now, False, False)
         Dim settings As New DataSet() With {.Namespace = "urn:adc:files:domainsettings"}
