@@ -23,6 +23,8 @@ Public Class ListenerTests
         Dim writer As Type = GetType(mdiADCTracker).Assembly.GetType("ADChangeTracker.Configuration.SettingsXmlWriter")
         Assert.True(writer.GetMethod("WriteSQLServerSettingstoXML").Invoke(Nothing, {MainWindowTests.Setting("SECURITY_SQL_SERVER", "127.0.0.1,14330"), Utilities.SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL, "sa", MainWindowTests.Setting("SECURITY_SQL_PASSWORD", "Security#1")}))
         Assert.True(Utilities.IsSQLServerSettingsAvailable)
+        ' The database, as the settings window's OK makes it (MoveDataToSqlServer), before the listener looks for it.
+        Call New Pelvera.ADChangeTracker.Manager.AuditingInfoBase().CheckDB()
         IO.File.Delete(Product.ApplicationSettingsPath(Utilities.DOMAIN_SETTINGS_FILE_NAME))
         Dim domains As DataTable = Utilities.GetDomainServerSettingsFromXML()
         domains.Rows.Add("example.test", Host, "", AdUser, Nothing, Nothing, 0, 0, True, Now, Now, False, True)
