@@ -12,6 +12,33 @@ namespace EventLogCollector.Tests
     {
         static SystemModel Sys(string eventId) => new SystemModel { HostName = "DC1", DomainName = "EXAMPLE", EventId = eventId, EventRecordID = 42, ChangeMadeOn = "2024-05-01 10:00:00", Computer = "DC1.example.test", ProviderName = "Microsoft-Windows-Security-Auditing" };
 
+        static readonly string Server = Environment.GetEnvironmentVariable("SECURITY_SQL_SERVER") ?? "127.0.0.1,14330";
+        static readonly string Login = "Data Source=" + Server + ";User ID=sa;Password=Security#1;MultipleActiveResultSets=True;Initial Catalog=";
+
+        /// <summary>Runs the test on a new database of its own, which is dropped afterwards.</summary>
+        static async Task WithDatabase(Func<string, Task> test)
+        {
+            string database = "EventLogCollectorTests" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            using (var master = new SqlConnection(Login + "master"))
+            {
+                master.Open();
+                new SqlCommand("CREATE DATABASE [" + database + "]", master).ExecuteNonQuery();
+            }
+            try
+            {
+                await test(database);
+            }
+            finally
+            {
+                SqlConnection.ClearAllPools();
+                using (var master = new SqlConnection(Login + "master"))
+                {
+                    master.Open();
+                    new SqlCommand("DROP DATABASE [" + database + "]", master).ExecuteNonQuery();
+                }
+            }
+        }
+
         [Fact]
         public void EventIdsAreQueriedInBatchesOf22()
         {
@@ -70,18 +97,10 @@ namespace EventLogCollector.Tests
         [Fact]
         public async Task CollectAuditingDataReadsADescriptionChangeFromTheDomainControllersSecurityLog()
         {
-            string server = Environment.GetEnvironmentVariable("SECURITY_SQL_SERVER") ?? "127.0.0.1,14330";
             string host = Environment.GetEnvironmentVariable("SECURITY_AD_HOST") ?? "localhost";
             string user = Environment.GetEnvironmentVariable("SECURITY_AD_USER") ?? "EXAMPLE\\Administrator";
             string password = Environment.GetEnvironmentVariable("SECURITY_AD_PASSWORD") ?? "Security#1";
-            string database = "EventLogCollectorTests" + Guid.NewGuid().ToString("N").Substring(0, 8);
-            string login = "Data Source=" + server + ";User ID=sa;Password=Security#1;MultipleActiveResultSets=True;Initial Catalog=";
-            using (var master = new SqlConnection(login + "master"))
-            {
-                master.Open();
-                new SqlCommand("CREATE DATABASE [" + database + "]", master).ExecuteNonQuery();
-            }
-            try
+            await WithDatabase(async database =>
             {
                 // An administrator changes Bob's description, which the DC records as 5136 (value added).
                 string description = "Collected " + DateTime.Now.Ticks;
@@ -95,10 +114,10 @@ namespace EventLogCollector.Tests
                 }
                 var task = new TaskInfo { DomainName = "EXAMPLE", HostName = host, DomainControllerName = host, UserName = user, Password = password, DateRange = "Last hour",
                     StartDate = DateTime.Now.ToString(), EndDate = DateTime.Now.ToString(), lstEventId = new[] { "5136" } };
-                await new CollectAuditingData(server, SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL, "sa", "Security#1", "", database).CollectAuditingDataAsync(new List<TaskInfo> { task });
+                await new CollectAuditingData(Server, SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL, "sa", "Security#1", "", database).CollectAuditingDataAsync(new List<TaskInfo> { task });
 
                 List<string> tables = await new DatabaseOperations().GetTableName("ADEvents", "EXAMPLE", host);
-                using (var con = new SqlConnection(login + database))
+                using (var con = new SqlConnection(Login + database))
                 {
                     con.Open();
                     var read = new SqlCommand("SELECT g.[Event ID], a.[Change made by], a.[Change Type], a.[Object Path] FROM [" + tables[0] + "] g JOIN [" + tables[1] + "] a ON a.[Event Record ID] = g.[Event Record ID] WHERE a.[Property Name] = 'description' AND a.[New Value] = @value", con);
@@ -109,36 +128,19 @@ namespace EventLogCollector.Tests
                         Assert.Equal(new object[] { "5136", "EXAMPLE\\Administrator", "Modified (Value Added)", "CN=Bob Brown,OU=Staff,DC=example,DC=test" }, Enumerable.Range(0, 4).Select(reader.GetValue));
                     }
                 }
-            }
-            finally
-            {
-                SqlConnection.ClearAllPools();
-                using (var master = new SqlConnection(login + "master"))
-                {
-                    master.Open();
-                    new SqlCommand("DROP DATABASE [" + database + "]", master).ExecuteNonQuery();
-                }
-            }
+            });
         }
 
         [Fact]
         public async Task DatabaseOperationsCreateBothTablesAndBulkCopyTheRows()
         {
-            string server = Environment.GetEnvironmentVariable("SECURITY_SQL_SERVER") ?? "127.0.0.1,14330";
-            string database = "EventLogCollectorTests" + Guid.NewGuid().ToString("N").Substring(0, 8);
-            string login = "Data Source=" + server + ";User ID=sa;Password=Security#1;MultipleActiveResultSets=True;Initial Catalog=";
-            using (var master = new SqlConnection(login + "master"))
-            {
-                master.Open();
-                new SqlCommand("CREATE DATABASE [" + database + "]", master).ExecuteNonQuery();
-            }
-            try
+            await WithDatabase(async database =>
             {
                 var db = new DatabaseOperations();
                 List<string> tables = await db.GetTableName("ADEvents", "EXAMPLE", "DC1");
                 var model = new LogOnModel { LogonType = "3", TargetUserName = "john", TargetDomainName = "EXAMPLE", ChangeMadeBy = "EXAMPLE\\john", IpAddress = "10.0.0.5" };
                 DataTable[] rows = new EventsDataParallelism().GetEventRows(Sys("4624"), model);
-                using (var con = new SqlConnection(login + database))
+                using (var con = new SqlConnection(Login + database))
                 {
                     Assert.False(await db.DoesTableExistsInDatabaseAsync(tables[0], con));
                     await db.CreateGeneralTableAsync(tables[0], con);
@@ -155,16 +157,7 @@ namespace EventLogCollector.Tests
                         Assert.False(reader.Read());
                     }
                 }
-            }
-            finally
-            {
-                SqlConnection.ClearAllPools();
-                using (var master = new SqlConnection(login + "master"))
-                {
-                    master.Open();
-                    new SqlCommand("DROP DATABASE [" + database + "]", master).ExecuteNonQuery();
-                }
-            }
+            });
         }
     }
 }
