@@ -138,8 +138,8 @@ Namespace Global.Pelvera.ReportViewer.Manager
                         Dim y As Single = rctBounds.Top, h As Single = objFont.GetHeight(e.Graphics) + 2
                         ' A line is as tall as its tallest cell, wrapped in its column.
                         Dim LineHeight = Function(values As IEnumerable(Of String)) values.Select(Function(v) e.Graphics.MeasureString(v, objFont, New SizeF(rctBounds.Width / Math.Max(1, values.Count()), rctBounds.Height)).Height + 2).Concat({h}).Max()
-                        Dim DrawLine = Sub(values As IEnumerable(Of String))
-                                           Dim x As Single = rctBounds.Left, w As Single = rctBounds.Width / Math.Max(1, values.Count()), lh As Single = LineHeight(values)
+                        Dim DrawLine = Sub(values As IEnumerable(Of String), lh As Single)
+                                           Dim x As Single = rctBounds.Left, w As Single = rctBounds.Width / Math.Max(1, values.Count())
                                            For Each strValue As String In values
                                                e.Graphics.DrawString(strValue, objFont, Brushes.Black, New RectangleF(x, y, w, lh))
                                                x += w
@@ -148,15 +148,20 @@ Namespace Global.Pelvera.ReportViewer.Manager
                                        End Sub
                         If intRow = 0 Then
                             For Each objHeader In ReportHeaders
-                                DrawLine({objHeader.Key & ": " & objHeader.Value})
+                                Dim strHeader As String() = {objHeader.Key & ": " & objHeader.Value}
+                                DrawLine(strHeader, LineHeight(strHeader))
                             Next
                             y += h
                         End If
-                        DrawLine(objTable.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+                        Dim strColumns As String() = objTable.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray()
+                        DrawLine(strColumns, LineHeight(strColumns))
                         ' Each page takes at least one row, so that a row taller than a page still prints (cut at the foot).
                         Dim intFirst As Integer = intRow
-                        While intRow < intRows AndAlso (intRow = intFirst OrElse y + LineHeight(objTable.Rows(intRow).ItemArray.Select(Function(v) v.ToString())) <= rctBounds.Bottom)
-                            DrawLine(objTable.Rows(intRow).ItemArray.Select(Function(v) v.ToString()))
+                        While intRow < intRows
+                            Dim strValues As String() = objTable.Rows(intRow).ItemArray.Select(Function(v) v.ToString()).ToArray()
+                            Dim sngHeight As Single = LineHeight(strValues)
+                            If intRow <> intFirst AndAlso y + sngHeight > rctBounds.Bottom Then Exit While
+                            DrawLine(strValues, sngHeight)
                             intRow += 1
                         End While
                         e.HasMorePages = intRow < intRows
