@@ -98,9 +98,8 @@ Public Class ListenerTests
             Assert.Equal("Microsoft-Windows-Security-Auditing", created("Source"))
             Assert.Equal("User Account Management", created("Category"))
             Assert.True(Math.Abs((CDate(created("Change made on")) - Now).TotalMinutes) < 2)
-            ' The 4662 of the creation names the object and its attributes, and who wrote them.
-            Dim access As DataTable = ListenerLogs("[Event ID] = '4662' AND [Object Path] = @value", path)
-            Assert.Contains(access.Rows.Cast(Of DataRow), Function(r) r("Change made by").ToString() = AdUser AndAlso r("Object Type").ToString() = "user" AndAlso r("Property Name").ToString() = "sAMAccountName")
+            ' The 4662 of the creation names the object and its attributes, and who wrote them (stored as the listener gets to it).
+            Assert.True(WaitFor(Function() ListenerLogs("[Event ID] = '4662' AND [Object Path] = @value", path).Rows.Cast(Of DataRow).Any(Function(r) r("Change made by").ToString() = AdUser AndAlso r("Object Type").ToString() = "user" AndAlso r("Property Name").ToString() = "sAMAccountName")), "no 4662 of the creation")
         Finally
             service.PerformAction(WindowServiceAction.Stop, True)
         End Try
