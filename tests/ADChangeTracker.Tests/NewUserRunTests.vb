@@ -181,11 +181,13 @@ Public Class NewUserRunTests
     <Fact>
     Public Sub SavedTrackingScopeIsShownWhenTheDialogReopens()
         Dim shown As New List(Of String)
+        ' The user acts once the window manager has activated the dialog (its first activation fills the grid).
+        Dim scope As Func(Of Form) = Function() If(Form.ActiveForm Is Window("frmAuditingScopeDialog"), Window("frmAuditingScopeDialog"), Nothing)
         Run({Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "ChangeScopeButton")),
              Function()
-                 If Window("frmAuditingScopeDialog") Is Nothing Then Return False
-                 Part(Window("frmAuditingScopeDialog"), "optSelectedContainers").PerformClick()
-                 Return Click(Part(Window("frmAuditingScopeDialog"), "BrowseContainerButton"))
+                 If scope() Is Nothing Then Return False
+                 Part(scope(), "optSelectedContainers").PerformClick()
+                 Return Click(Part(scope(), "BrowseContainerButton"))
              End Function,
              Function()
                  Dim picker As Form = Window("Form")
@@ -197,8 +199,8 @@ Public Class NewUserRunTests
              Function() Window("frmAuditingScopeDialog") IsNot Nothing AndAlso Part(Window("frmAuditingScopeDialog"), "ContainersGrid").RowCount > 0 AndAlso Click(Part(Window("frmAuditingScopeDialog"), "OkButton")),
              Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "ChangeScopeButton")),
              Function()
-                 If Window("frmAuditingScopeDialog") Is Nothing Then Return False
-                 Dim grid As DataGridView = Part(Window("frmAuditingScopeDialog"), "ContainersGrid")
+                 If scope() Is Nothing Then Return False
+                 Dim grid As DataGridView = Part(scope(), "ContainersGrid")
                  shown.AddRange(grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value) & ";" & CStr(r.Cells(1).Value)))
                  Return Click(Part(Window("frmAuditingScopeDialog"), "CancelCommandButton"))
              End Function})
