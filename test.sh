@@ -19,21 +19,22 @@ cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* bin/
 sed -i 's#<runtime>#<runtime><legacyUnhandledExceptionPolicy enabled="1"/>#' bin/xunit.console.exe.config
 source stubs/start-stand-ins.sh
 passed=0; failed=0
-# Each test class runs in a runner of its own (its file bears its name). Mono can abort a whole runner
+# Each test class runs in a runner of its own (its file bears its name; a class that runs no test
+# fails). Mono can abort a whole runner
 # while an LDAP reader thread is aborted (mono/mono#20181), more often on a busy machine; then no
 # results were written, and the class runs again, up to three times in all, after the service hosts
 # that the aborted run had started are stopped.
 for file in $(grep -lE '<Fact|\[Fact' tests/*/*.vb tests/*/*.cs); do
-  project=$(basename "$(dirname "$file")"); class=$project.$(basename "${file%.*}")
-  xml=".run/$class.xml"
+  project=$(basename "$(dirname "$file")"); class=$(basename "${file%.*}")
+  xml=".run/$project.$class.xml"
   for try in 1 2 3; do
     rm -f "$xml"
-    stubs/desktop.sh mono bin/xunit.console.exe "tests/$project/bin/$project.dll" -class "$class" -parallel none -xml "$xml"
+    stubs/desktop.sh mono bin/xunit.console.exe "tests/$project/bin/$project.dll" -method "*.$class.*" -parallel none -xml "$xml"
     [ -f "$xml" ] && break
     echo "the runner ended without results ($class, run $try)"
     pkill -f ServiceControl.exe
   done
-  read -r p f < <(python3 -c "import sys,xml.etree.ElementTree as E;a=E.parse(sys.argv[1]).getroot().find('assembly');print(a.get('passed'),int(a.get('failed'))+int(a.get('errors') or 0))" "$xml" 2>/dev/null || echo "0 1")
+  read -r p f < <(python3 -c "import sys,xml.etree.ElementTree as E;a=E.parse(sys.argv[1]).getroot().find('assembly');print(a.get('passed'),int(a.get('failed'))+int(a.get('errors') or 0)+(a.get('total')=='0'))" "$xml" 2>/dev/null || echo "0 1")
   passed=$((passed + p)); failed=$((failed + f))
 done
 echo "$passed passed, $failed failed"
