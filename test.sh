@@ -20,10 +20,9 @@ sed -i 's#<runtime>#<runtime><legacyUnhandledExceptionPolicy enabled="1"/>#' bin
 source stubs/start-stand-ins.sh
 passed=0; failed=0
 # Each test class runs in a runner of its own (its file bears its name; a class that runs no test
-# fails). Mono can abort a whole runner
-# while an LDAP reader thread is aborted (mono/mono#20181), more often on a busy machine; then no
-# results were written, and the class runs again, up to three times in all, after the service hosts
-# that the aborted run had started are stopped.
+# fails). Mono can abort a whole runner while an LDAP reader thread is aborted (mono/mono#20181),
+# more often on a busy machine; then no results were written, and the class runs again, up to three
+# times in all, after the service hosts that the aborted run had started are stopped.
 for file in $(grep -lE '<Fact|\[Fact' tests/*/*.vb tests/*/*.cs); do
   project=$(basename "$(dirname "$file")"); class=$(basename "${file%.*}")
   xml=".run/$project.$class.xml"
