@@ -185,9 +185,10 @@ Public Class NewUserRunTests
         Dim scope As Func(Of Form) = Function() If(Form.ActiveForm Is Window("frmAuditingScopeDialog"), Window("frmAuditingScopeDialog"), Nothing)
         Run({Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "ChangeScopeButton")),
              Function()
-                 If scope() Is Nothing Then Return False
-                 Part(scope(), "optSelectedContainers").PerformClick()
-                 Return Click(Part(scope(), "BrowseContainerButton"))
+                 Dim dialog As Form = scope()
+                 If dialog Is Nothing Then Return False
+                 Part(dialog, "optSelectedContainers").PerformClick()
+                 Return Click(Part(dialog, "BrowseContainerButton"))
              End Function,
              Function()
                  Dim picker As Form = Window("Form")
@@ -199,10 +200,11 @@ Public Class NewUserRunTests
              Function() Window("frmAuditingScopeDialog") IsNot Nothing AndAlso Part(Window("frmAuditingScopeDialog"), "ContainersGrid").RowCount > 0 AndAlso Click(Part(Window("frmAuditingScopeDialog"), "OkButton")),
              Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "ChangeScopeButton")),
              Function()
-                 If scope() Is Nothing Then Return False
-                 Dim grid As DataGridView = Part(scope(), "ContainersGrid")
+                 Dim dialog As Form = scope()
+                 If dialog Is Nothing Then Return False
+                 Dim grid As DataGridView = Part(dialog, "ContainersGrid")
                  shown.AddRange(grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value) & ";" & CStr(r.Cells(1).Value)))
-                 Return Click(Part(Window("frmAuditingScopeDialog"), "CancelCommandButton"))
+                 Return Click(Part(dialog, "CancelCommandButton"))
              End Function})
         Assert.Equal({"OU=Sales,DC=example,DC=test;True"}, shown)
     End Sub
