@@ -75,6 +75,16 @@ namespace EventLogCollector
                     }
                     DBEntities dBEntities2 = dBEntities1;
                     dBEntities1.mstrCreateQuery = "CREATE TABLE [" + dBEntities2.mstrTableName + "] (" + sb.ToString() + ")";
+                    if (sqlCon.State != ConnectionState.Open)
+                    {
+                        await sqlCon.OpenAsync();
+                    }
+                    using (SqlCommand cmdCreate = new SqlCommand("IF OBJECT_ID(@tableName, N'U') IS NULL " + dBEntities1.mstrCreateQuery, sqlCon))
+                    {
+                        cmdCreate.Parameters.AddWithValue("@tableName", "[" + dBEntities2.mstrTableName + "]");
+                        await cmdCreate.ExecuteNonQueryAsync();
+                    }
+                    sqlCon.Close();
                     this._appLogs.WriteToLog(strClassName, strMethodName, "StoreEvents_DBAsync - Table Name: " + dBEntities2.mstrTableName + " is Created", 0, "");
 
                     blStatus = await _objDbOperaitons.BulkCopy_InsertAsync(sqlCon, dBEntities2.mstrTableName, dt);
