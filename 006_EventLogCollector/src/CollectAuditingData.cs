@@ -170,9 +170,9 @@ namespace EventLogCollector
 
         public async Task CollectQueryAsync(TaskInfo info)
         {
-            // If GetRemoteSessionAsync throws, sessionTask keeps this local session, so the null
-            // check below still passes and the batches are queued against it.
-            EventLogSession sessionTask = new EventLogSession();
+            // If GetRemoteSessionAsync throws, sessionTask stays null, so the null check below
+            // skips this machine.
+            EventLogSession sessionTask = null;
             try
             {
                 Audit objAudit = new Audit();
@@ -185,8 +185,8 @@ namespace EventLogCollector
                     _appLogs.WriteToLog(_moduleName + "-" + _className, "RemoteMachine-" + info.HostName, ex.Message, 00, "");
 
                 }
-                // This is false only when GetRemoteSessionAsync returns null without throwing; the
-                // machine is then skipped with nothing logged.
+                // This is false when GetRemoteSessionAsync throws or returns null; the machine is
+                // then skipped.
                 if (sessionTask != null)
                 {
                     try
