@@ -172,7 +172,7 @@ namespace EventLogCollector
 
                     // A failure while handling one record is logged and the loop continues. The
                     // next ReadEvent sits inside this try, so if ReadEvent itself throws,
-                    // evtRecord keeps its old value and the loop repeats with the same record.
+                    // evtRecord has already been cleared and the loop ends.
                     try     
                     {
                         evtDetailInfo.EvtDetail = evtRecord;    // assign value outside constructor to avoid crash
@@ -181,6 +181,7 @@ namespace EventLogCollector
                         // send Eventlogs Senders to Receiving Block at this point !
                         await _bufferAndActionBlocks._bufferEvents.SendAsync(evtDetailInfo); 
 
+                        evtRecord = null;
                         evtRecord = eventLReader.ReadEvent();
                     }
                     catch (Exception e)
