@@ -34,9 +34,8 @@ namespace EventLogCollector
 
             strStartDateValue = strStartDate;
             strEndDateValue = strEndDate;
-            // Only the time-of-day part of each input is kept here, and the date part is read
-            // again later, so both strings must parse with Convert.ToDateTime or the method fails
-            // before the try block.
+            // Both strings must parse with Convert.ToDateTime, or the method fails here, before
+            // the try block.
             strStartTimeValue = Convert.ToDateTime(strStartDate).ToString("HH:mm:ss");
             strEndTimeValue = Convert.ToDateTime(strEndDate).ToString("HH:mm:ss");
 
@@ -68,15 +67,15 @@ namespace EventLogCollector
                         dTotalMiliSecondsTimePeriod = (1000.0 * 60 * 60) * 24 * 30;
                         break;
                     case "Custom range":
-                        strDateTimeRange = Convert.ToDateTime(strStartDateValue).ToString("yyyy-MM-dd");
-                        // Only the time is converted to UTC and then joined to the local calendar
-                        // date, so near midnight the date and time can refer to different days.
-                        dtStartDateValue = DateTime.Parse(strStartTimeValue).ToUniversalTime();
+                        strDateTimeRange = Convert.ToDateTime(strStartDateValue).ToUniversalTime().ToString("yyyy-MM-dd");
+                        // The full date and time are converted to UTC together, so the date and
+                        // time always refer to the same day.
+                        dtStartDateValue = Convert.ToDateTime(strStartDateValue).ToUniversalTime();
                         // The start is padded with .000Z and the end with .999Z so that both
                         // boundary seconds are included.
                         strDateTimeRange = strDateTimeRange + "T" + dtStartDateValue.ToString("HH:mm:ss") + ".000Z";
-                        strTimeRange = Convert.ToDateTime(strEndDateValue).ToString("yyyy-MM-dd");
-                        dtEndDateValue = DateTime.Parse(strEndTimeValue).ToUniversalTime();
+                        strTimeRange = Convert.ToDateTime(strEndDateValue).ToUniversalTime().ToString("yyyy-MM-dd");
+                        dtEndDateValue = Convert.ToDateTime(strEndDateValue).ToUniversalTime();
                         strTimeRange = strTimeRange + "T" + dtEndDateValue.ToString("HH:mm:ss") + ".999Z";
                         break;
                 }
