@@ -376,6 +376,7 @@ namespace EventLogCollector
         {
             SqlCommand objCommand = null;
             SqlDataReader sqlRead = null;
+            _columnNames = new List<string>();
             try
             {
                 if (objCn != null)
@@ -420,9 +421,9 @@ namespace EventLogCollector
                 }
             }
 
-            // The list is kept in a field. If the connection was null or not open, or the query
-            // failed before reading, this returns the list from an earlier call, or null if there
-            // was none.
+            // The list is kept in a field and reset at the start of each call. If the connection
+            // was null or not open, or the query failed before reading, this returns an empty
+            // list.
             return await Task.FromResult(_columnNames);
         }
 
