@@ -78,8 +78,8 @@ namespace EventLogCollector
                 {
                     // Text is cut at the last NUL. If no NUL is present, LastIndexOf returns -1
                     // and Substring throws, which the catch turns into an empty list.
-                    domainNameBuffer = domainNameBuffer.Substring(0, domainNameBuffer.LastIndexOf("\0"));
-                    accountNameBuffer = accountNameBuffer.Substring(0, accountNameBuffer.LastIndexOf("\0"));
+                    domainNameBuffer = domainNameBuffer.Substring(0, domainNameBuffer.LastIndexOf('\0'));
+                    accountNameBuffer = accountNameBuffer.Substring(0, accountNameBuffer.LastIndexOf('\0'));
                     // Produces "DOMAIN\name". When the domain is blank, the name is used alone.
                     var str = !string.IsNullOrWhiteSpace(domainNameBuffer) ? string.Format("{0}{1}{2}", (object)domainNameBuffer, (object)"\\", (object)accountNameBuffer) : string.Format("{0}", (object)accountNameBuffer);
                     accountName = str;
