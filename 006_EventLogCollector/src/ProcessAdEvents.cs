@@ -126,9 +126,10 @@ namespace EventLogCollector
             }
             catch (Exception ex)
             {
-                // Any failure in the lookups or the open is only logged. The method then carries
-                // on and can still return true.
+                // Any failure in the lookups or the open is logged and reported to the caller as
+                // false.
                 log.WriteToLog(appName, cName, ex.Message, 0, string.Empty);
+                return false;
             }
 
             #region Collect AD objects Events
