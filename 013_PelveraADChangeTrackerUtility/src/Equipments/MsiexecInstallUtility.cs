@@ -40,13 +40,14 @@ namespace Pelvera.ADChangeTracker.Utility.Equipments
 
         /// <summary>
         /// Starts msiexec and returns at once without waiting for it to exit, so the result is
-        /// false even when the launch succeeds.
+        /// true when the launch succeeds.
         /// </summary>
         private bool Install(MsiAction i, string s)
         {
             try
             {
                 Process.Start(Msiexec, GetArgument(i, s));
+                return true;
             }
             catch (Exception ex)
             {
@@ -69,11 +70,11 @@ namespace Pelvera.ADChangeTracker.Utility.Equipments
                 // Install expects a package path, while Uninstall and Repair expect a product
                 // code.
                 case MsiAction.Install:
-                    return string.Format("/i \"{0}\"/qn", s);
+                    return string.Format("/i \"{0}\" /qn", s);
                 case MsiAction.Uninstall:
                     return string.Format("/uninstall \"{0}\" /qr", s);
                 case MsiAction.Repair:
-                    return string.Format("/f \"{0}\"/qn", s);
+                    return string.Format("/f \"{0}\" /qn", s);
                 default:
                     return string.Empty;
             }
