@@ -59,6 +59,20 @@ namespace EventLogCollector.Tests
                 await query.SecurityEventLogQueryAsync("Last 30 days", ids, "2024-05-01 00:00:00", "2024-05-02 00:00:00"));
             string custom = await query.SecurityEventLogQueryAsync("Custom range", ids, "2024-05-01 12:00:00", "2024-05-03 12:00:00");
             Assert.Matches(@"TimeCreated\[@SystemTime&gt;='2024-05-01T\d\d:00:00\.000Z' and @SystemTime&lt;='2024-05-03T\d\d:00:00\.999Z'\]", custom);
+            // Nine hours ahead of UTC, 01:00 on 2 May is 16:00 on 1 May in UTC: the date turns with the time.
+            string zone = Environment.GetEnvironmentVariable("TZ");
+            Environment.SetEnvironmentVariable("TZ", "Asia/Tokyo");
+            TimeZoneInfo.ClearCachedData();
+            try
+            {
+                Assert.Contains("TimeCreated[@SystemTime&gt;='2024-05-01T16:00:00.000Z' and @SystemTime&lt;='2024-05-01T17:00:00.999Z']",
+                    await query.SecurityEventLogQueryAsync("Custom range", ids, "2024-05-02 01:00:00", "2024-05-02 02:00:00"));
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("TZ", zone);
+                TimeZoneInfo.ClearCachedData();
+            }
         }
 
         [Fact]
