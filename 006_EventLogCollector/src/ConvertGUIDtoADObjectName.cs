@@ -24,7 +24,7 @@ namespace EventLogCollector
         /// all return the input guid unchanged. A non-empty LDAPFilter replaces the objectGUID
         /// filter.
         /// </summary>
-        internal string ResolveGuidToObjectName(string guid, string isDomain, string DomainNameServer, string DomainDistinguishedName, bool isTombstone = false, string LDAPFilter = "")
+        internal string ResolveGuidToObjectName(string guid, string strHostName, string strUserName, string strPassword, bool isTombstone = false, string LDAPFilter = "")
         {
             string strDefaultNamingContext = string.Empty;
             DirectoryEntry LDAPEntry = new DirectoryEntry();
@@ -48,13 +48,11 @@ namespace EventLogCollector
             LDAPstrObjectGUID = ConvertByteToStringGUID(guid);
 
             CollectAdObjects objCollectAdObjects = new CollectAdObjects();
-            string strServerDefaultNamingContext = objCollectAdObjects.GetDefaultNamingContextAsync(isDomain, DomainNameServer, DomainDistinguishedName);
+            string strServerDefaultNamingContext = objCollectAdObjects.GetDefaultNamingContextAsync(strHostName, strUserName, strPassword);
             strDefaultNamingContext = strServerDefaultNamingContext;
             if (!string.IsNullOrWhiteSpace(strDefaultNamingContext))
             {
-                // DomainNameServer and DomainDistinguishedName are passed here as the user name
-                // and password arguments.
-                LDAPEntry = InitializeLDAPEntryObject(strDefaultNamingContext, DomainNameServer, DomainDistinguishedName, System.DirectoryServices.AuthenticationTypes.Secure);
+                LDAPEntry = InitializeLDAPEntryObject(strDefaultNamingContext, strUserName, strPassword, System.DirectoryServices.AuthenticationTypes.Secure);
                 if (LDAPEntry != null)
                 {
                     LDAPSearcher = InitializeLDAPSearchObject(LDAPEntry, System.DirectoryServices.SearchScope.Subtree,
