@@ -48,8 +48,7 @@ namespace EventLogCollector
             LDAPstrObjectGUID = ConvertByteToStringGUID(guid);
 
             CollectAdObjects objCollectAdObjects = new CollectAdObjects();
-            string strServerDefaultNamingContext = objCollectAdObjects.GetDefaultNamingContextAsync(strHostName, strUserName, strPassword);
-            strDefaultNamingContext = strServerDefaultNamingContext;
+            strDefaultNamingContext = objCollectAdObjects.GetDefaultNamingContextAsync(strHostName, strUserName, strPassword);
             if (!string.IsNullOrWhiteSpace(strDefaultNamingContext))
             {
                 LDAPEntry = InitializeLDAPEntryObject(strDefaultNamingContext, strUserName, strPassword, System.DirectoryServices.AuthenticationTypes.Secure);
