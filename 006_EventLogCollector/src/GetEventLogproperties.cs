@@ -16,25 +16,25 @@ namespace EventLogCollector
                 // For object access and permission change codes the path is appended whole. For
                 // example, "SRV1" and "D:\Data" give "\\SRV1\D:\Data".
                 case "4663":
-                    str = string.Format("{0}{1}{2}{3}", (object)"\\\\", (object)mechinename, (object)"\\", (object)filepath);
+                    str = string.Format("{0}{1}{2}{3}", "\\\\", mechinename, "\\", filepath);
                     break;
                 case "4670":
-                    str = string.Format("{0}{1}{2}{3}", (object)"\\\\", (object)mechinename, (object)"\\", (object)filepath);
+                    str = string.Format("{0}{1}{2}{3}", "\\\\", mechinename, "\\", filepath);
                     break;
                 // For share codes the first three characters of the path are dropped before it is
                 // appended. A path shorter than three characters throws
                 // ArgumentOutOfRangeException, and a null path throws NullReferenceException.
                 case "5140":
-                    str = string.Format("{0}{1}{2}", (object)"\\\\", (object)mechinename, (object)filepath.Remove(0, 3));
+                    str = string.Format("{0}{1}{2}", "\\\\", mechinename, filepath.Remove(0, 3));
                     break;
                 case "5142":
-                    str = string.Format("{0}{1}{2}", (object)"\\\\", (object)mechinename, (object)filepath.Remove(0, 3));
+                    str = string.Format("{0}{1}{2}", "\\\\", mechinename, filepath.Remove(0, 3));
                     break;
                 case "5144":
-                    str = string.Format("{0}{1}{2}", (object)"\\\\", (object)mechinename, (object)filepath.Remove(0, 3));
+                    str = string.Format("{0}{1}{2}", "\\\\", mechinename, filepath.Remove(0, 3));
                     break;
                 case "5143":
-                    str = string.Format("{0}{1}{2}", (object)"\\\\", (object)mechinename, (object)filepath.Remove(0, 3));
+                    str = string.Format("{0}{1}{2}", "\\\\", mechinename, filepath.Remove(0, 3));
                     break;
             }
             return str;

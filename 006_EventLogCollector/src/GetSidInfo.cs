@@ -81,7 +81,7 @@ namespace EventLogCollector
                     domainNameBuffer = domainNameBuffer.Substring(0, domainNameBuffer.LastIndexOf('\0'));
                     accountNameBuffer = accountNameBuffer.Substring(0, accountNameBuffer.LastIndexOf('\0'));
                     // Produces "DOMAIN\name". When the domain is blank, the name is used alone.
-                    var str = !string.IsNullOrWhiteSpace(domainNameBuffer) ? string.Format("{0}{1}{2}", (object)domainNameBuffer, (object)"\\", (object)accountNameBuffer) : string.Format("{0}", (object)accountNameBuffer);
+                    var str = !string.IsNullOrWhiteSpace(domainNameBuffer) ? string.Format("{0}{1}{2}", domainNameBuffer, "\\", accountNameBuffer) : string.Format("{0}", accountNameBuffer);
                     accountName = str;
                     accounttype = this.GettingObjectType(sidUse);
                     accInfoArrayList.Add(new AccInfo()
