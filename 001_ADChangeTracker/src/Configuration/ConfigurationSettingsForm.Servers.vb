@@ -168,30 +168,30 @@ Partial Friend Class ConfigurationSettingsForm
     ''' Checks run only while the SQL node is selected; any other node passes. Text is trimmed
     ''' first, so whitespace-only input counts as empty.
     ''' </summary>
-    Private Function ValidateInputs2() As Boolean
+    Private Function ValidateInputs() As Boolean
         Try
             If (Me.ServerTree.SelectedNode.Tag = "sql") Then
                 If (Trim(Me.NameTextBox.Text) = "") Then
                     Me.StatusPanel.Visible = True
                     Me.ShowBalloonTip("Enter SQL server name.", Me.NameTextBox, "Invalid", ToolTipIcon.Warning)
                     Me.ShowBalloonTip("Enter SQL server name.", Me.NameTextBox, "Invalid", ToolTipIcon.Warning)
-                    ValidateInputs2 = False
-                    Return ValidateInputs2
+                    ValidateInputs = False
+                    Return ValidateInputs
                 End If
                 If Me.PrimaryRadioButton.Checked Then
                     If (Trim(Me.ServerComboBox.Text) = "") Then
                         Me.StatusPanel.Visible = True
                         Me.ShowBalloonTip("For SQL authentication, user name should not be empty.", Me.ServerComboBox, "Invalid", ToolTipIcon.Warning)
                         Me.ShowBalloonTip("For SQL authentication, user name should not be empty.", Me.ServerComboBox, "Invalid", ToolTipIcon.Warning)
-                        ValidateInputs2 = False
-                        Return ValidateInputs2
+                        ValidateInputs = False
+                        Return ValidateInputs
                     End If
                     If (Me.PasswordValue.Text.Trim = "") Then
                         Me.StatusPanel.Visible = True
                         Me.ShowBalloonTip("For SQL authentication, password should not be empty.", Me.PasswordValue, "Invalid", ToolTipIcon.Warning)
                         Me.ShowBalloonTip("For SQL authentication, password should not be empty.", Me.PasswordValue, "Invalid", ToolTipIcon.Warning)
-                        ValidateInputs2 = False
-                        Return ValidateInputs2
+                        ValidateInputs = False
+                        Return ValidateInputs
                     End If
                 End If
             End If
@@ -334,7 +334,7 @@ Partial Friend Class ConfigurationSettingsForm
     ''' </summary>
     Private Sub OnOkClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Try
-            If (Me.ValidateInputs2 = True) Then
+            If (Me.ValidateInputs = True) Then
                 If blnObjListChanged = True Then
                     Me.WriteIncludedobjectClassSettingstoXML()
                 End If
