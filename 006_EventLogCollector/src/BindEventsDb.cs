@@ -75,16 +75,10 @@ namespace EventLogCollector
                     }
                     DBEntities dBEntities2 = dBEntities1;
                     dBEntities1.mstrCreateQuery = "CREATE TABLE [" + dBEntities2.mstrTableName + "] (" + sb.ToString() + ")";
-                    if (sqlCon.State != ConnectionState.Open)
+                    if (await _objDbOperaitons.DoesTableExistsInDatabaseAsync(dBEntities2.mstrTableName, sqlCon) == false)
                     {
-                        await sqlCon.OpenAsync();
+                        await _objDbOperaitons.ExecuteQueryAsync(sqlCon, dBEntities1.mstrCreateQuery);
                     }
-                    using (SqlCommand cmdCreate = new SqlCommand("IF OBJECT_ID(@tableName, N'U') IS NULL " + dBEntities1.mstrCreateQuery, sqlCon))
-                    {
-                        cmdCreate.Parameters.AddWithValue("@tableName", "[" + dBEntities2.mstrTableName + "]");
-                        await cmdCreate.ExecuteNonQueryAsync();
-                    }
-                    sqlCon.Close();
                     this._appLogs.WriteToLog(strClassName, strMethodName, "StoreEvents_DBAsync - Table Name: " + dBEntities2.mstrTableName + " is Created", 0, "");
 
                     blStatus = await _objDbOperaitons.BulkCopy_InsertAsync(sqlCon, dBEntities2.mstrTableName, dt);
