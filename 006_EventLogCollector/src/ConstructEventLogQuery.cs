@@ -67,15 +67,15 @@ namespace EventLogCollector
                         dTotalMiliSecondsTimePeriod = (1000.0 * 60 * 60) * 24 * 30;
                         break;
                     case "Custom range":
-                        strDateTimeRange = Convert.ToDateTime(strStartDateValue).ToUniversalTime().ToString("yyyy-MM-dd");
                         // The full date and time are converted to UTC together, so the date and
                         // time always refer to the same day.
                         dtStartDateValue = Convert.ToDateTime(strStartDateValue).ToUniversalTime();
+                        strDateTimeRange = dtStartDateValue.ToString("yyyy-MM-dd");
                         // The start is padded with .000Z and the end with .999Z so that both
                         // boundary seconds are included.
                         strDateTimeRange = strDateTimeRange + "T" + dtStartDateValue.ToString("HH:mm:ss") + ".000Z";
-                        strTimeRange = Convert.ToDateTime(strEndDateValue).ToUniversalTime().ToString("yyyy-MM-dd");
                         dtEndDateValue = Convert.ToDateTime(strEndDateValue).ToUniversalTime();
+                        strTimeRange = dtEndDateValue.ToString("yyyy-MM-dd");
                         strTimeRange = strTimeRange + "T" + dtEndDateValue.ToString("HH:mm:ss") + ".999Z";
                         break;
                 }
