@@ -390,7 +390,6 @@ namespace EventLogCollector
 
                         using (sqlRead)
                         {
-                            _columnNames = new List<string>();
                             while (sqlRead.Read())
                             {
                                 _columnNames.Add(sqlRead[0].ToString());
