@@ -66,6 +66,9 @@ Public Class frmDisplayTable
             Me.DetailsGrid.Columns(1).Width = 110
             Me.DetailsGrid.Columns(2).Width = 40
             Me.DetailsGrid.Columns(3).Width = 260
+        Else
+            Me.EventsLink.Enabled = False
+            Me.EventsLink.Visible = False
         End If
 
     End Sub
