@@ -101,17 +101,18 @@ Friend Class ChangeReportsForm
                         End If
                     End While
                 End If
-                If oSQLDataReader IsNot Nothing Then
-                    oSQLDataReader.Close()
-                End If
-                oSQLDataReader = Nothing
                 strErrFillter = ""
 
             End If
-            Database.CloseSQLCOnnection(oCon)
 
         Catch ex As System.Exception
             Utilities.WriteToLog(CLASS_NAME, "GetMissingDetails", ex.Message, 0, "")
+        Finally
+            If oSQLDataReader IsNot Nothing Then
+                oSQLDataReader.Close()
+            End If
+            oSQLDataReader = Nothing
+            Database.CloseSQLCOnnection(oCon)
         End Try
     End Sub
 End Class
