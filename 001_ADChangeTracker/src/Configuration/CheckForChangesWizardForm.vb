@@ -54,10 +54,10 @@ Friend Class CheckForChangesWizardForm
         End If
 
         formView = CType(e.View, UI.FormView)
-        BannerTitleLabel.Text = titlePrefix & formView.Title
-        BannerDescriptionLabel.Text = formView.Description
 
         If formView IsNot Nothing Then
+            BannerTitleLabel.Text = titlePrefix & formView.Title
+            BannerDescriptionLabel.Text = formView.Description
             wizardViewTransition = e.View
             ' Each page's transition flags decide which buttons are allowed on it.
             FinishButton.Enabled = wizardViewTransition.SupportsFinish
