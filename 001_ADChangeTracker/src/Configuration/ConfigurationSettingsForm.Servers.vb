@@ -367,6 +367,7 @@ Partial Friend Class ConfigurationSettingsForm
             Dim dngbConSts As DataGridView = Me.ObjectGrid
             dngbConSts.RowCount = 0
             dngbConSts.ColumnCount = 0
+            dngbConSts.ColumnCount = 8
             dngbConSts.Columns.Item(0).HeaderText = "Domain Name"
             dngbConSts.Columns.Item(1).HeaderText = "Domain COntroller Name"
             dngbConSts.Columns.Item(2).HeaderText = "User Name"
@@ -389,21 +390,21 @@ Partial Friend Class ConfigurationSettingsForm
                         .Rows.Item(.RowCount - 1).Cells(1).Value = drDomainSetting.Item("Domain COntroller Name")
                         .Rows.Item(.RowCount - 1).Cells(2).Value = drDomainSetting.Item("User Name")
                         If ProfileManagerBase.IsProfileExists(.Rows.Item(.RowCount - 1).Cells(2).Value) Then
-                            Dim pwdCred As NetworkCredential = ProfileManagerBase.GetNetworkCredential(.Rows.Item(.RowCount - 1).Cells(3).Value)
+                            Dim pwdCred As NetworkCredential = ProfileManagerBase.GetNetworkCredential(.Rows.Item(.RowCount - 1).Cells(2).Value)
                             ' The real password is kept in the cell Tag; the cell itself shows
                             ' only a fixed mask.
                             .Rows.Item(.RowCount - 1).Cells(3).Tag = pwdCred.Password
                             .Rows.Item(.RowCount - 1).Cells(3).Value = "********"
                             pwdCred = Nothing
                         Else
-                            WriteToLog("frmConfigurationSettings", "LoadDomainDetailsInGrid", "Stored profile for the username '" & .Rows.Item(.RowCount - 1).Cells(3).Value & "' not available.", 0L, "")
+                            WriteToLog("frmConfigurationSettings", "LoadDomainDetailsInGrid", "Stored profile for the username '" & .Rows.Item(.RowCount - 1).Cells(2).Value & "' not available.", 0L, "")
                         End If
                         ' Loaded rows always start as not connected until the domain is tested
                         ' again.
                         .Rows.Item(.RowCount - 1).Cells(4).Value = "Not connected"
                         .Rows.Item(.RowCount - 1).Cells(4).Style.ForeColor = System.Drawing.Color.Red
                         .Rows.Item(.RowCount - 1).Cells(5).Value = drDomainSetting.Item("DC Input Option")
-                        .Rows.Item(.RowCount - 1).Cells(6).Value = drDomainSetting.Item("Is Credential Stored")
+                        .Rows.Item(.RowCount - 1).Cells(7).Value = drDomainSetting.Item("Is Credential Stored")
                     End With
                 Next
                 ' The rows are already copied into the grid, so the table is emptied.
@@ -495,6 +496,7 @@ Partial Friend Class ConfigurationSettingsForm
 
         End Select
         domainSelectionObject = Nothing
+        frmSelectDomainController.Dispose()
         ' Runs after every button, including a cancelled dialog. Edit, Delete and Properties stay
         ' enabled only while rows remain.
         SetServerButtonsEnabled(Me.ObjectGrid.RowCount > 0)
