@@ -71,16 +71,12 @@ Partial Class ConfigurationSettingsForm
             If objAuthenticatedConnection.IsDomainSelectionValid = True Then
                 objSelectedNode.UserName = objAuthenticatedConnection.UserName
                 objSelectedNode.AuthInfo = objAuthenticatedConnection.AuthInfo
-                ' The tree is told apart by its Name string, so renaming either control in the
-                ' designer changes which loader runs.
-                If Node.TreeView.Name = "tvwAllObject" Then
-                    AddDomainRow(objAuthenticatedConnection, Me.tvwAllObject.SelectedNode.Index)
-                Else
-                    AddDomainRow(objAuthenticatedConnection, Me.tvwSchemaProp.SelectedNode.Index)
-                End If
+                AddDomainRow(objAuthenticatedConnection, Node.Index)
                 ' The tag is replaced so that later expansions and refreshes use the credentials
                 ' just entered instead of prompting again.
                 Node.Tag = objAuthenticatedConnection
+                ' The tree is told apart by its Name string, so renaming either control in the
+                ' designer changes which loader runs.
                 If Node.TreeView.Name = "tvwAllObject" Then
                     FillSchemaClassNodes(Node, objSelectedNode.DCName, objSelectedNode.DomainName, objSelectedNode.UserName, objSelectedNode.AuthInfo)
                 Else
