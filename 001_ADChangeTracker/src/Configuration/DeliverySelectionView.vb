@@ -193,6 +193,10 @@ Partial Friend Class DeliverySelectionView
             chkEmail.CheckState = IIf(.EmailReport, CheckState.Checked, CheckState.Unchecked)
 
             txtExportPath.Text = .ExportPath
+            chkExportToTimeStampFolder.Checked = .ExportToTimeStampFolder
+            If cboPrinters.Items.Contains(.PrinterName) Then
+                cboPrinters.SelectedItem = .PrinterName
+            End If
 
             ' A stored format matching none of these cases leaves the radio buttons unchanged and
             ' keeps ExportFormat as loaded.
@@ -224,12 +228,13 @@ Partial Friend Class DeliverySelectionView
             cboFileFormats.SelectedItem = .EMailAttachFormat
             chkZip.Checked = .EMailCanCompress
             ' Falls back to the shared SMTP settings only when the server or the From address is
-            ' missing. This runs after txtSMTPServer has been filled, so it changes only the
-            ' settings object.
+            ' missing. This runs after txtSMTPServer has been filled, so an empty server box takes
+            ' the shared server.
             If String.IsNullOrEmpty(.SMTPServerName) OrElse
                 String.IsNullOrEmpty(.EmailFromAddress) Then
                 CommonFunctions.GetSMTPServerSettingsFromXML(.SMTPServerName,
                                                              .EmailFromAddress)
+                If String.IsNullOrEmpty(txtSMTPServer.Text) Then txtSMTPServer.Text = .SMTPServerName
             End If
 
             If (chkEmail.CheckState = CheckState.Unchecked) Then
@@ -386,7 +391,7 @@ Partial Friend Class DeliverySelectionView
 
             frmAddEmailSettings.ShowDialog(Me)
 
-            ' On Cancel nothing is copied back. On OK only the To box is refreshed on this page.
+            ' On Cancel nothing is copied back. On OK the To and server boxes are refreshed on this page.
             If frmAddEmailSettings.DialogResult = DialogResult.OK Then
                 .SMTPServerName = frmAddEmailSettings.SMTPServerName
                 .EmailFromAddress = frmAddEmailSettings.FromAddress
@@ -395,6 +400,7 @@ Partial Friend Class DeliverySelectionView
                 .EMailBodyText = frmAddEmailSettings.EmailBodyText
 
                 txtToAddress.Text = .EMailToAddress
+                txtSMTPServer.Text = .SMTPServerName
             End If
             frmAddEmailSettings.Dispose()
         End With
