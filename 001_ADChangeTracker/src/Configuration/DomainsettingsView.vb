@@ -155,6 +155,7 @@ Partial Class DomainSettingsView
                 End If
         End Select
         domainInfo = Nothing
+        dcSelectionForm.Dispose()
         ' Recomputed after every action, so deleting the last row disables Edit, Delete and
         ' Properties.
         ButtonState(DomainsGrid.RowCount > 0)
@@ -187,6 +188,7 @@ Partial Class DomainSettingsView
                 domainRow.Cells(2).Tag = domainInfo.AuditingScope
             Else
                 domainRow.Cells(2).Value = "Entire Domain"
+                domainRow.Cells(2).Tag = Nothing
             End If
             domainRow.Cells(3).Value = domainInfo.UserName
             If String.IsNullOrEmpty(domainInfo.AuthInfo) = False Then
