@@ -145,7 +145,7 @@ Partial Friend Class ScheduleSettingsView
             l = CommonFunctions.GetMonthNames()
             If Not IsNothing(l) Then
                 ABC = CInt(UBound(l))
-                For i = 0 To ABC
+                For i = 0 To ABC - 1
                     .SelectedMonths = .SelectedMonths & UCase(l(i))
                     If i < ABC Then
                         .SelectedMonths = .SelectedMonths & " | "
@@ -219,7 +219,7 @@ Partial Friend Class ScheduleSettingsView
         Else ' User info there bind it with provided value
             txtRunas.Text = strUserName
             objschedule.Password = strPassword
-            objschedule.RunAs = strPassword
+            objschedule.RunAs = strUserName
         End If
         'bind values only if it is a schedule update
         If blnIsTaskExists Then
