@@ -99,6 +99,15 @@ Namespace Configuration
                 ' The failure is only logged. The caller gets no error text, just whatever classes
                 ' were added before it.
                 Utilities.WriteToLog(FormName, "CollectClassesfromADSchema", ex.Message, 0, "")
+            Finally
+                If schemaClassCollection IsNot Nothing Then
+                    For Each objClass As ActiveDirectorySchemaClass In schemaClassCollection
+                        objClass.Dispose()
+                    Next
+                End If
+                If schema IsNot Nothing Then
+                    schema.Dispose()
+                End If
             End Try
 
         End Sub
@@ -153,6 +162,10 @@ Namespace Configuration
                 ' The error text reaches the caller only through this field, which
                 ' CollectPropfromSchema copies back into strErrorMsg.
                 _errorMessage = ex.Message
+            Finally
+                If schema IsNot Nothing Then
+                    schema.Dispose()
+                End If
             End Try
 
         End Sub
