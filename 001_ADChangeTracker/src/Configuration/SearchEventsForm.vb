@@ -205,9 +205,9 @@ Friend Class SearchEventsForm
 
                         domainName = strDomains.Substring(0, strDomains.IndexOf(";"))
                         domainServerName = strDomains.Substring(strDomains.IndexOf(";") + 1)
-                        ' FindItemWithText returns the first item whose text begins with the given
-                        ' string, ignoring case.
-                        lvwItem = Me.DomainsListView.FindItemWithText(domainName)
+                        ' With isPrefixSearch False, FindItemWithText returns the first item whose
+                        ' whole text equals the given string, ignoring case. It throws on an empty list.
+                        lvwItem = If(Me.DomainsListView.Items.Count = 0, Nothing, Me.DomainsListView.FindItemWithText(domainName, False, 0, False))
                         If lvwItem IsNot Nothing Then
                             lvwItem.Checked = True
                         End If
@@ -474,7 +474,7 @@ Friend Class SearchEventsForm
     'Remove button click action to the selected search template from file path
     Private Sub btnRemove_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RemoveButton.Click
 
-        If Not String.IsNullOrEmpty(CStr(SavedSearchComboBox.Items.Item(SavedSearchComboBox.SelectedIndex))) Then
+        If SavedSearchComboBox.SelectedIndex >= 0 AndAlso Not String.IsNullOrEmpty(CStr(SavedSearchComboBox.Items.Item(SavedSearchComboBox.SelectedIndex))) Then
             If MessageBox.Show("Are you sure you want to remove the selected search template?", "Remove template", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 Me.DeleteSettingsForFromXML(CStr(SavedSearchComboBox.Items.Item(SavedSearchComboBox.SelectedIndex)))
                 Me.SavedSearchComboBox.Text = SearchtempRestString
@@ -698,6 +698,7 @@ Friend Class SearchEventsForm
             Database.CloseSQLCOnnection(sqlcon)
         Catch ex As Exception
             Utilities.WriteToLog("frmEventsHistoryManager", "CleanEventsHistoryInstance", ex.Message, 0, "")
+            If sqlcon IsNot Nothing Then Database.CloseSQLCOnnection(sqlcon)
         End Try
     End Sub
     'Method to rest all the control values
