@@ -59,7 +59,7 @@ Class SearchEventsForm2
                             logTableName = strDomain.Substring(0, strDomain.IndexOf(";")) + "-ADCT_LogDumps"
                             whereClause = GetSqlQuery(strDomain, searchSettings, sqlConnection)
                             strQueryy = String.Format("INSERT INTO {0} SELECT * FROM [{1}] {2}", BracketName(logTableName), "ADCT_Listener_Logs", whereClause)
-                            If Database.ExecuteQuery(strQueryy, sqlConnection, Me.moduleName) Then
+                            If Not String.IsNullOrEmpty(whereClause) AndAlso Database.ExecuteQuery(strQueryy, sqlConnection, Me.moduleName) Then
                                 deleteQuery = String.Format("DELETE FROM [{0}] {1}", "ADCT_Listener_Logs", whereClause)
                                 Database.ExecuteQuery(deleteQuery, sqlConnection, Me.moduleName)
                             End If
@@ -77,7 +77,7 @@ Class SearchEventsForm2
 #Region "Collect Reports"
     Public Function CollectData() As DataTable
         Dim strArryDomains() As String = Nothing
-        Dim da As SqlDataAdapter
+        Dim da As SqlDataAdapter = Nothing
         Try
 
             If Database.OpenSQLConnection(Utilities.SQLDBName, sqlConnection, "", "") Then
@@ -97,6 +97,8 @@ Class SearchEventsForm2
             End If
         Catch ex As Exception
             Utilities.WriteToLog(moduleName, "CollectData", ex.Message, 0, "")
+            If da IsNot Nothing Then da.Dispose()
+            If sqlConnection IsNot Nothing AndAlso sqlConnection.State <> System.Data.ConnectionState.Closed Then Database.CloseSQLCOnnection(sqlConnection)
         End Try
         Return Nothing
     End Function
@@ -116,7 +118,7 @@ Class SearchEventsForm2
                 If .selectEntireDB Then
                     strEventID.Append("WHERE [Host Name]=" + Utilities.Quotes(strHostname) + " AND [Domain Name]=" + Utilities.Quotes(strDomainName))
                 Else
-                    strEventID.Append("WHERE ([ReportGenerated Date] >=" + Utilities.Quotes(.StartDate.ToString) + " AND [ReportGenerated Date] < DATEADD(second,1," + Utilities.Quotes(.ToDate.AddDays(1).ToString) + ")) AND [Host Name]=" + Utilities.Quotes(strHostname) + " AND [Domain Name]=" + Utilities.Quotes(strDomainName))
+                    strEventID.Append("WHERE ([ReportGenerated Date] >=" + Utilities.Quotes(.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)) + " AND [ReportGenerated Date] < DATEADD(second,1," + Utilities.Quotes(.ToDate.AddDays(1).ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)) + ")) AND [Host Name]=" + Utilities.Quotes(strHostname) + " AND [Domain Name]=" + Utilities.Quotes(strDomainName))
                 End If
                 strResult = strEventID.ToString
 
@@ -143,14 +145,12 @@ CleanUp:
         Try
             Dim strEventIdQuery As String = String.Empty
             Dim counter As Integer = 0
-            Dim LastItemName As String
             If arrval.Length = 0 Then Return Nothing
             If arrval.Length = 1 Then
                 strEventIdQuery &= "[Event ID]=" & Utilities.Quotes(arrval(0))
             ElseIf arrval.Length > 1 Then
-                LastItemName = arrval(arrval.GetUpperBound(0))
                 For counter = 0 To arrval.Length - 1
-                    If arrval(counter) = LastItemName Then
+                    If counter = arrval.GetUpperBound(0) Then
                         strEventIdQuery &= "[Event ID]=" & Utilities.Quotes(arrval(counter))
                     Else
                         strEventIdQuery &= "[Event ID]=" & Utilities.Quotes(arrval(counter)) & " or "
