@@ -551,7 +551,7 @@ Friend Class ServiceAlertsForm
       If ExistingNodes Is Nothing OrElse ExistingNodes.Count = 0 Then
         tvwDomainControllers.Nodes(UiLabels.DcRootKey).Nodes.Add(DCName, DCName.ToUpper, UiLabels.ComputerBlueImageKey, UiLabels.ComputerBlueImageKey)
         tvwDomainControllers.ExpandAll()
-        tvwDomainControllers.SelectedNode = tvwDomainControllers.Nodes(DCName)
+        tvwDomainControllers.SelectedNode = tvwDomainControllers.Nodes(UiLabels.DcRootKey).Nodes(DCName)
       End If
 
       If Not DCInfo Is Nothing Then
@@ -584,7 +584,7 @@ Friend Class ServiceAlertsForm
     Dim Operation As String = String.Empty
 
     Try
-      Dim objSelectDCs As New frmDCSelection(SharedDefinitions.SettingsCategory.AlertSettings)
+      Using objSelectDCs As New frmDCSelection(SharedDefinitions.SettingsCategory.AlertSettings)
       Dim resultedAuthInfo As DomainSelectionInfo
 
       If Not dcDomainInfo Is Nothing Then
@@ -606,6 +606,7 @@ Friend Class ServiceAlertsForm
           Return resultedAuthInfo
         End If
       End With
+      End Using
 
     Catch ex As Exception
       Utilities.WriteToLog(MODULE_NAME, "GetAuthenticatedDCInfo - " & Operation, ex.Message, 0, "")
@@ -709,8 +710,11 @@ Friend Class ServiceAlertsForm
   End Sub
 
   Private Sub BtnOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnOk.Click
-    ' The return value is ignored, so the form closes whether or not the write succeeded.
-    MyAlerts.PublishSettingsUpdate()
+    ' The form stays open when the write fails, so the edited settings are kept.
+    If Not MyAlerts.PublishSettingsUpdate() Then
+      MessageBox.Show("The e-mail alert settings could not be saved.", Me.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+      Return
+    End If
     Close()
   End Sub
 
@@ -936,7 +940,7 @@ Friend Class ServiceAlertsForm
 
   Private Function OpenAlertConfigDialog(ByVal modificationType As SharedDefinitions.ObjectAction, ByVal AlertInfo As EventInfoForAlerts, ByRef ModificationStatus As Boolean) As Boolean
     Try
-      Dim AlertConfig As New frmAlertsConfigure(modificationType, CurrentDCName, AlertInfo)
+      Using AlertConfig As New frmAlertsConfigure(modificationType, CurrentDCName, AlertInfo)
       ' The dialog receives the live list, not a copy.
       AlertConfig.MissionSettings = ListenerMissionSrc
 
@@ -950,6 +954,7 @@ Friend Class ServiceAlertsForm
         ModificationStatus = AlertConfig.IsSaved
         Return True
       End If
+      End Using
 
     Catch ex As Exception
       Utilities.WriteToLog(MODULE_NAME, "OpenAlertConfigDialog", ex.Message, 0, "")
