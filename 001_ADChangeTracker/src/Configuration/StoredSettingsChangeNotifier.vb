@@ -136,6 +136,12 @@ Namespace Configuration
                     Utilities.WriteToLog(LogTitle, "IsFinalAlertSettingsInducesServiceRestart", "Hosts added or removed", 0L, "")
                     Return True
                 End If
+                If FinalListenerMissionDetails IsNot Nothing AndAlso StoredMissions IsNot Nothing AndAlso
+                   (FinalListenerMissionDetails.Exists(Function(fin) Not StoredMissions.Exists(Function(sto) Utilities.IsStringsEqualsIgnoringCase(sto.HostName, fin.HostName))) OrElse
+                    StoredMissions.Exists(Function(sto) Not FinalListenerMissionDetails.Exists(Function(fin) Utilities.IsStringsEqualsIgnoringCase(fin.HostName, sto.HostName)))) Then 'hosts replaced
+                    Utilities.WriteToLog(LogTitle, "IsFinalAlertSettingsInducesServiceRestart", "Hosts added or removed", 0L, "")
+                    Return True
+                End If
                 ' Reached with equal counts. If the final list is Nothing and the stored one is
                 ' empty, the loop throws, and the outer catch logs it and returns False.
                 Dim ret As Boolean = IsAnyAlertSettingsModificationInSameDCsAlone(StoredMissions, FinalListenerMissionDetails)
