@@ -63,6 +63,7 @@ Partial Friend Class TipsForm
         fntBold = New Font(TipText.Font, FontStyle.Regular)
         TipText.SelectionFont = fntBold
         TipText.SelectedText = text
+        AddHandler Me.Disposed, Sub() fntBold.Dispose()
     End Sub
 
     Private Sub TipsForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
