@@ -42,7 +42,7 @@ Public Class ProfileDialog
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOK.Click
         If IsValidInput() Then
             Me._userName = Me.UserNameBox.Text.Trim
-            Me._password = Me.PasswordBox.Text.Trim
+            Me._password = Me.PasswordBox.Text
             Me._description = Me.txtDescription.Text.Trim
 
             Try
@@ -61,8 +61,9 @@ Public Class ProfileDialog
                     End If
                 End If
             Catch ex As Exception
-                ' Errors are only logged, and the dialog stays open with no message.
+                ' Errors are logged and shown to the user.
                 ErrorLog.ActiveErrorLogWriter.WriteToLog("ProfileDialog", "cmdOK_Click", ex.Message)
+                MessageBox.Show("Unable to add new profile: " & ex.Message, "New Profile", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
     End Sub
