@@ -83,6 +83,7 @@ Public Class ProgressClass : Inherits System.Windows.Forms.Control
     ''' </summary>
     Public Sub ValidateDomain(ByVal parent As System.Windows.Forms.Form, ByRef objDomainSelInfo As DomainSelectionInfo, ByRef ErrorDescription As String)
         mobjDomainSelInfo = objDomainSelInfo
+        mstrErrorDescription = ""
         ProcessStatus.StartProcess(parent, "Validate Domain", Nothing)
         objDomainSelInfo = mobjDomainSelInfo
         ErrorDescription = mstrErrorDescription
@@ -126,7 +127,7 @@ Public Class ProgressClass : Inherits System.Windows.Forms.Control
             sNetBiosComputerName = String.Empty
             sNetBiosDomainName = String.Empty
 
-            If Not String.IsNullOrEmpty(Len(Trim(DCneme))) Then
+            If Not String.IsNullOrEmpty(Trim(DCneme)) Then
                 objAuditingInfo = New AuditingInfoBase()
                 If objAuditingInfo.GetNetBiosName(DCneme, UserName, AuthInfo, netBiosDomainName, netBiosComputerName, ErrorDescription) = True Then
                     'We will display the message here.
