@@ -431,17 +431,18 @@ Public Class frmAlertsConfigure
                             'Validate the Multiple EventIDs are valid
                             If ControlToValidate.Text.Contains(",") Then
                                 EventIDs = ControlToValidate.Text.Split(","c).Distinct.ToArray
-
+                                ' Every piece must be numeric. Empty pieces pass, as the alert service
+                                ' skips them, unless nothing else is given.
                                 For Each eventID In EventIDs
-                                    If IsNumeric(eventID) Then
-                                        Me.SetErrorProvider(ControlToValidate, String.Empty)
-                                        Return True
-                                    Else
+                                    If Not IsNumeric(eventID) AndAlso (eventID <> String.Empty OrElse EventIDs.Length = 1) Then
                                         If ShowAllError Then
                                             Me.SetErrorProvider(ControlToValidate, ValidationMessages.InvalidNumberMessage)
                                         End If
+                                        Return False
                                     End If
                                 Next
+                                Me.SetErrorProvider(ControlToValidate, String.Empty)
+                                Return True
 
                             Else
                                 If IsNumeric(ControlToValidate.Text) Then
