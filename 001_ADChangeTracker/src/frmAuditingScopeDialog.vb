@@ -135,10 +135,10 @@ Public Class frmAuditingScopeDialog
             optSelectedContainers.Checked = True
             For introw = 0 To arrvalues.Length - 1
                 With ContainersGrid
-                    .RowCount += 1
-                    CCONTAINERNAME = arrvalues(introw).Split(Chr(59))(0)
-                    BINCLUDESUBCONTAINERS = CInt(arrvalues(introw).Split(Chr(59))(1))
                     If String.IsNullOrEmpty(arrvalues(introw)) = False Then
+                        .RowCount += 1
+                        CCONTAINERNAME = arrvalues(introw).Split(Chr(59))(0)
+                        BINCLUDESUBCONTAINERS = CInt(arrvalues(introw).Split(Chr(59))(1))
                         .Rows(.RowCount - 1).Cells(0).Value = CCONTAINERNAME
                         .Rows(.RowCount - 1).Cells(1).Value = CBool(BINCLUDESUBCONTAINERS)
                     End If
