@@ -376,13 +376,13 @@ Public Class frmChangeReports
                     ' this value against Add.
                     ObjectName = .SelectedRows(0).Cells(3).Value.ToString
                     PropertyName = .SelectedRows(0).Cells(4).Value.ToString
-                    strChangeTime = .SelectedRows(0).Cells(8).Value.ToString
+                    strChangeTime = GetChangeTimeText(.SelectedRows(0).Cells(8).Value)
                     strUserName = .SelectedRows(0).Cells(7).Value.ToString
                 Else
                     p_BlnShowGpoCollection = False
                     ObjectClass = ("")
                     PropertyName = .SelectedRows(0).Cells(4).Value.ToString
-                    strChangeTime = .SelectedRows(0).Cells(8).Value.ToString
+                    strChangeTime = GetChangeTimeText(.SelectedRows(0).Cells(8).Value)
                     strUserName = .SelectedRows(0).Cells(7).Value.ToString
                 End If
                 ' Clears the previous event's fields so a row with no matching log row shows
@@ -498,6 +498,14 @@ Public Class frmChangeReports
             WriteToLog(strSource, scMethodName, ex.Message, 0, "")
         End Try
     End Sub
+    Friend Shared Function GetChangeTimeText(ByVal pValue As Object) As String
+        ' A date value is written in a culture-neutral form, to the second, so SQL Server reads
+        ' it the same way under any date settings.
+        If TypeOf pValue Is DateTime Then
+            Return CType(pValue, DateTime).ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
+        End If
+        Return pValue.ToString
+    End Function
     Private Sub ClearEVControls()
         On Error Resume Next
         DateTimeBox.Text = ("")
