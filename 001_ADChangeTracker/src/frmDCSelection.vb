@@ -48,6 +48,8 @@ Public Class frmDCSelection
     Dim m_ParentForm As SharedDefinitions.SettingsCategory
 
     Dim m_AlreadyConnectedDCs As List(Of String)
+    ' One icon serves every opening, so its native handle is made only once.
+    Private Shared m_DomainsIcon As System.Drawing.Icon
 #End Region
 
 #Region "CONSTRUCTOR DECLARATION"
@@ -147,8 +149,11 @@ Public Class frmDCSelection
 
     Private Sub frmDCSelection_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
-        Dim ExitBmp As Bitmap = CType(ADChangeTracker.mdiADCTracker.ImageList16x16.Images.Item("domains"), Bitmap)
-        Me.Icon = System.Drawing.Icon.FromHandle(ExitBmp.GetHicon)
+        If m_DomainsIcon Is Nothing Then
+            Dim ExitBmp As Bitmap = CType(ADChangeTracker.mdiADCTracker.ImageList16x16.Images.Item("domains"), Bitmap)
+            m_DomainsIcon = System.Drawing.Icon.FromHandle(ExitBmp.GetHicon)
+        End If
+        Me.Icon = m_DomainsIcon
 
 
         'Assign Tooltip text
@@ -585,9 +590,8 @@ Public Class frmDCSelection
             'otherwise clean the base domain object Username and password
             If chkConnectAs.CheckState = CheckState.Checked Then
                 m_DomainSelectionObject.UserName = Trim(txtUserName.Text)
-                ' The password is trimmed like the user name, so leading and trailing spaces are
-                ' not kept.
-                strAuthInfo = Trim(txtPassword.Text)
+                ' The password is kept as typed, with any leading and trailing spaces.
+                strAuthInfo = txtPassword.Text
                 'Setting Alternate credentials option is used flag
                 m_DomainSelectionObject.IsAlternateCredentialsUsed = True
             Else
