@@ -188,7 +188,7 @@ Public Class frmMonths
         Catch ex As Exception
             ' A load error is only logged. The form still opens with whatever check states were
             ' set before the failure.
-            Utilities.WriteToLog(CStr(Err.Number), Err.Description, "frmMonths", CType("Form_Load", Long), "")
+            Utilities.WriteToLog("frmMonths", "Form_Load", Err.Description, Err.Number, "")
         End Try
     End Sub
 
