@@ -145,6 +145,7 @@ Public Class frmProfileManagerDialog
             items = Nothing
         End Try
 
+        Return bResult
     End Function
 
     Private Sub ClearList()
@@ -254,6 +255,7 @@ Public Class frmProfileManagerDialog
             LoadProfiles()
             Me.Invalidate()
         End If
+        objProfileDialog.Dispose()
     End Sub
 
     Private Sub RemoveProfileButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveProfileButton.Click
