@@ -133,12 +133,14 @@ Public Class frmRotatingProgressDialog
                 ' OverflowException, which the outer Catch logs before any domain is visited. With
                 ' three rows the value is CInt(33.33) = 33.
                 currentprocessCount = CInt(100 / mdtDomainTable.Rows.Count)
-                If System.IO.Directory.Exists(strFolderName) = False Then
+                If String.IsNullOrEmpty(strFolderName) = False AndAlso System.IO.Directory.Exists(strFolderName) = False Then
                     System.IO.Directory.CreateDirectory(exportSettingValue.ExportPath)
                 End If
                 currrentTime = Now
-                strTimeStamp = currrentTime.ToString("yyyy-MM-dd hh-mm-ss")
-                If exportSettingValue.ExportToTimeStampFolder = True Then
+                strTimeStamp = currrentTime.ToString("yyyy-MM-dd HH-mm-ss")
+                If String.IsNullOrEmpty(strFolderName) Then
+                    ' No export folder is configured, so no folder is prepared.
+                ElseIf exportSettingValue.ExportToTimeStampFolder = True Then
                     System.IO.Directory.CreateDirectory(strFolderName)
                     Err.Clear()
                     strFolderName = strFolderName + "\" + strTimeStamp
@@ -179,6 +181,7 @@ Public Class frmRotatingProgressDialog
                             ' Array.Resize creates the arrays when they are Nothing and otherwise
                             ' keeps their leading elements.
                             Array.Resize(.AuditingScope, arrDomainViewsScope.Length)
+                            .IncludeSubContainers = Nothing
                             Array.Resize(.IncludeSubContainers, arrDomainViewsScope.Length)
                             For str = 0 To arrDomainViewsScope.Length - 1
 
@@ -369,6 +372,7 @@ Public Class frmRotatingProgressDialog
             End If
 
             strFileName = exportSettings.DomainName + "-ADCT_GPOCH"
+            dtblAuditingInfo = Nothing
             If Database.HasData(Utilities.SQLDBName, strFileName) = True Then
 
                 sqlString = "SELECT [Object Name],[Object Path], [Change Type], [Category], [Property Name], [Old Value], [New Value], [Change made by], [Change made on] FROM [" + strFileName.Replace("]", "]]") + "]"
@@ -411,7 +415,7 @@ Public Class frmRotatingProgressDialog
         Dim iMArginLeft As Double
         Dim iMarginButton As Double
         Dim PaperWidth As Double
-        Dim PaperHeight As Integer
+        Dim PaperHeight As Double
         Try
             Dim strMailSubject As String
             Dim strSMTPServer As String
@@ -454,10 +458,9 @@ Public Class frmRotatingProgressDialog
                     With exportSettings
                         If .PagesSetupInfo.PapersSize IsNot Nothing Then
                             ' Stored values are hundredths of an inch, so a width of 850 becomes
-                            ' 8.5. Height goes through CInt, so 1169 becomes 12, while a width of
-                            ' 827 stays 8.27.
+                            ' 8.5, and a height of 1169 becomes 11.69.
                             PaperWidth = .PagesSetupInfo.PapersSize.Width / 100
-                            PaperHeight = CInt(.PagesSetupInfo.PapersSize.Height / 100)
+                            PaperHeight = .PagesSetupInfo.PapersSize.Height / 100
                             iMArginLeft = .PagesSetupInfo.MarginRegion.Left / 100
                             iMarginRight = .PagesSetupInfo.MarginRegion.Right / 100
                             iMarginTop = .PagesSetupInfo.MarginRegion.Top / 100
