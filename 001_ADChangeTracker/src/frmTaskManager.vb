@@ -164,6 +164,7 @@ Public Class frmTaskManager
                 Tablename = Replace(sel_domainName, "]", "]]") & "-ADCT_GPOCH_D"
                 strquery = "DELETE FROM [" & Tablename & "] WHERE [ReportGenerated Date] >=" & Utils.Quotes(ReportGeneratedDate) & " AND [ReportGenerated Date] < " & _
                             "DATEADD(second,1," & Utils.Quotes(ReportGeneratedDate) & ")"
+                Database.ExecuteQuery(strquery, SQLconn, "CleanUpHistoryInstance")
                 strquery = ""
                 Tablename = ""
                 Tablename = Replace(sel_domainName, "]", "]]") & "-ADCT_LogDumps"
