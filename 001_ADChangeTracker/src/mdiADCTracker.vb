@@ -409,7 +409,7 @@ Public Class mdiADCTracker
 
                 If dtDomainTable Is Nothing OrElse dtDomainTable.Rows.Count <= 0 Then
                     MessageBox.Show("Unable to save Active Directory snapshot due to following reason:" & vbCrLf & "Could not find Domain Settings", "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Me.Close()
+                    objCheckForSetting.Dispose()
                     Return
                 End If
                 objProcessingDlg = New clsDataCollectionProgress
