@@ -99,7 +99,7 @@ Public Class frmExporter
 
     Private Sub lblDomainNameChanged(ByVal textEntry As String)
         lblDomainName.Text = textEntry
-        lblDCName.Refresh()
+        lblDomainName.Refresh()
     End Sub
 
     Private Sub lblDCNameChanged(ByVal textEntry As String)
@@ -125,7 +125,7 @@ Public Class frmExporter
     Private Sub lblPbrStatus3UpdateProgressBarValue(ByVal iProgressValue As Integer)
         ' This adds to Value rather than setting it. Value must stay within Minimum to Maximum or
         ' the setter throws.
-        pbrStatus.Value += iProgressValue
+        pbrStatus.Value = Math.Min(pbrStatus.Value + iProgressValue, pbrStatus.Maximum)
         pbrStatus.Refresh()
     End Sub
 
@@ -176,7 +176,7 @@ Public Class frmExporter
         ' Exit Sub still leads to RunWorkerCompleted, which closes the form.
         If objDomainServerSettings Is Nothing OrElse objDomainServerSettings.Rows.Count <= 0 Then
             Utilities.WriteToLog(ClassName, "frmExporter_Load", "Could not find Domain settings", 0, "")
-            Me.Close()
+            Me.Invoke(New MethodInvoker(AddressOf Me.Close))
             Exit Sub
         End If
         iTotalRecordsCount = objDomainServerSettings.Rows.Count
@@ -265,6 +265,7 @@ Public Class frmExporter
                             ' Both arrays are sized to the entry count so each scope lines up with
                             ' its sub-container flag by index.
                             Array.Resize(.AuditingScope, ustrScope.Length)
+                            .IncludeSubContainers = Nothing
                             Array.Resize(.IncludeSubContainers, ustrScope.Length)
                             For j As Integer = 0 To ustrScope.Length - 1
                                 If Not String.IsNullOrEmpty(ustrScope(j)) Then
@@ -505,10 +506,9 @@ ErrHandler:
 
                         If Not .PagesSetupInfo.PapersSize Is Nothing Then
                             ' Sizes and margins are divided by 100 to match the 8.5 by 11 and 0.25
-                            ' defaults, e.g. width 850 gives 8.5. Height goes to Integer, so 1169
-                            ' gives 12.
+                            ' defaults, e.g. width 850 gives 8.5 and height 1169 gives 11.69.
                             Dim sngSize As Decimal = CType(.PagesSetupInfo.PapersSize.Width / 100, Decimal)
-                            Dim sngHeight As Integer = CType(.PagesSetupInfo.PapersSize.Height / 100, Integer)
+                            Dim sngHeight As Decimal = CType(.PagesSetupInfo.PapersSize.Height / 100, Decimal)
 
                             Dim sngLeftMargin As Decimal = CType(.PagesSetupInfo.MarginRegion.Left / 100, Decimal)
                             Dim sngRightMargin As Decimal = CType(.PagesSetupInfo.MarginRegion.Right / 100, Decimal)
