@@ -180,7 +180,7 @@ Friend Module mFunctions
                             ' Page setup is read only when a page height is stored. Otherwise
                             ' PagesSetupInfo keeps whatever it held, and its margins and paper
                             ' size may stay Nothing.
-                            If String.IsNullOrEmpty(_SettingsRow.Item("Page Height")) = False Then
+                            If String.IsNullOrEmpty(Convert.ToString(_SettingsRow.Item("Page Height"))) = False Then
                                 .PagesSetupInfo._IsLandscape = _SettingsRow.Item("IsLandscape Mode")
                                 With .PagesSetupInfo
                                     ' The stored margins are strings and are converted to integers
