@@ -327,6 +327,10 @@ Class CleanupProcessView
 
     Private Sub Update_ProcessStatus(ByVal sender As Object, _
     ByVal e As Pelvera.Windows.Application.UI.ProcessStatusUpdateEventArgs) Handles updatableObject.ProcessStatusUpdate
+        If Me.InvokeRequired AndAlso Me.IsHandleCreated Then
+            Me.Invoke(New Action(Of Object, Pelvera.Windows.Application.UI.ProcessStatusUpdateEventArgs)(AddressOf Update_ProcessStatus), sender, e)
+            Return
+        End If
         CleanupProcessLabel.Text = e.StatusText
         CleanupProcessLabel.Refresh()
         ' Value must stay within the bar's Minimum and Maximum, 0 to 100 by default, or
