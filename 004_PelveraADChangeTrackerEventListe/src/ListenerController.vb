@@ -60,6 +60,7 @@ Public Class ListenerController
                         Return True
                     Else
                         ErrorMessage = "Failed to create application database."
+                        Channel.Operations.ListenerStatusInfo.SetStartUpErrorDetails(ErrorMessage)
                         Return False
                     End If
                 Else
