@@ -225,6 +225,8 @@ Public Class ListenerStatusInfo : Implements IEquatable(Of ListenerStatusInfo)
                     Database.ExecuteQuery(query, connection, NameOf(SetListenerStatusInfo))
                     Database.CloseSQLCOnnection(connection)
 
+                    Return True
+
                 End If
 
             End If
