@@ -65,6 +65,7 @@ Public Class DataUtilities
     ''' </summary>
     Private Shared Function removeCharacterInArray(str As String, chars() As Char) As String
         Dim strArr() As String = str.Split(chars, StringSplitOptions.RemoveEmptyEntries)
+        If strArr.Length = 0 Then Return String.Empty
         Return strArr(0)
 
 
