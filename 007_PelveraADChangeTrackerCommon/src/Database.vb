@@ -315,6 +315,9 @@ Public NotInheritable Class Database
         Catch ex As Exception
             Utilities.WriteToLog(CLASS_FILE_NAME, "DeleteAndCreateSQLDataBase", ex.Message)
             MsgBox(ex.Message)
+        Finally
+            oCommand.Dispose()
+            CloseSQLCOnnection(oConnection)
         End Try
     End Sub
 
@@ -357,6 +360,9 @@ Public NotInheritable Class Database
         Catch ex As Exception
             Utilities.WriteToLog(CLASS_FILE_NAME, "CheckAndDeleteSQLDataBase", ex.Message)
 
+        Finally
+            oCommand.Dispose()
+            CloseSQLCOnnection(oConnection)
         End Try
     End Sub
 
@@ -765,15 +771,16 @@ Public NotInheritable Class Database
     Public Shared Function BulkCopyUsingDataTable(ByRef SqlConnection As SqlConnection, ByVal SourceDatatable As DataTable, ByVal DestinaltionTableName As String, ByVal BatchSize As Integer) As Boolean
         Try
             Using bulkCopy = New SqlBulkCopy(SqlConnection)
-                ' Rows are sent to the server in batches of 50.
-                bulkCopy.BatchSize = 50
+                ' Rows are sent to the server in batches of BatchSize.
+                bulkCopy.BatchSize = BatchSize
                 bulkCopy.DestinationTableName = DestinaltionTableName
-                ' A SqlException from the copy is shown in a message box. Any other exception is
+                ' A SqlException from the copy is logged. Any other exception is also
                 ' logged.
                 Try
                     bulkCopy.WriteToServer(SourceDatatable)
+                    BulkCopyUsingDataTable = True
                 Catch ex As SqlException
-                    MsgBox(ex.Message)
+                    WriteToLog(CLASS_FILE_NAME, "BulkCopyUsingDataTable", ex.Message)
                 End Try
             End Using
         Catch ex As Exception
