@@ -11,7 +11,7 @@ Namespace Dialogs
         Private m_KeepExistingText As String
         Private m_CancelText As String
         Private m_DisplayAlways As Boolean
-        Private m_credentialOverriderResult As CredentialsOverriderType
+        Private m_credentialOverriderResult As CredentialsOverriderType = CredentialsOverriderType.Cancel
 
         ''' <summary>
         ''' Shadows the base property, so through this type it always reports LeaveAsIs. Read
