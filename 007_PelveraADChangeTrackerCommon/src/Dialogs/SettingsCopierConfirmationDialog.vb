@@ -14,7 +14,9 @@ Namespace Dialogs
             MyBase.New()
             InitializeComponent()
             ' Shows the system question icon at 16x16.
-            Me.QueryTypePictureBox.Image = New Icon(SystemIcons.Question, 16, 16).ToBitmap()
+            Using questionIcon As New Icon(SystemIcons.Question, 16, 16)
+                Me.QueryTypePictureBox.Image = questionIcon.ToBitmap()
+            End Using
         End Sub
 
         ''' <summary>
