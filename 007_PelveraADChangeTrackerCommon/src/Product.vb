@@ -478,6 +478,7 @@ Public NotInheritable Class Product
             ' A failing subfolder is logged with an empty message, and the loop goes on with
             ' its siblings.
             For Each diSourceSubDir As DirectoryInfo In diSource.GetDirectories()
+                If String.Compare(diSourceSubDir.FullName, New DirectoryInfo(strAppDataPath).FullName, StringComparison.InvariantCultureIgnoreCase) = 0 Then Continue For
                 Try
                     CopySettingsDirectory(diSourceSubDir, diTarget.CreateSubdirectory(diSourceSubDir.Name), isMoveSettings)
                 Catch ex As Exception
