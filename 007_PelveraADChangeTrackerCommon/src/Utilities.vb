@@ -892,7 +892,7 @@ Public NotInheritable Class Utilities
 			Dim buffer() As Byte
 			Dim strData As String
 			Dim objPingOptions As PingOptions
-			Dim objPing As New Ping()
+			Using objPing As New Ping()
 			objPingOptions = New PingOptions()
 			objPingOptions.DontFragment = True
 			strData = "aaaaaaaaaaaaaaaaaaaaaaaaaaaaaaaa"
@@ -906,6 +906,7 @@ Public NotInheritable Class Utilities
 				Return True
 			End If
 			Return False
+			End Using
 		Catch ex As Exception
 			' Exceptions from Ping.Send, such as a name that does not resolve, are logged and
 			' treated as unreachable.
