@@ -260,12 +260,10 @@ Partial Public Class CustomExcelExport
                                 myStr.Length = 0
                                 myStr.Append("")
                             Else
-                                ' ParentColumnName.ToLower runs for every written cell, so a
-                                ' Nothing ParentColumnName ends the export at the first row in
-                                ' the Catch. Once a cell matches the parent name, it and all
-                                ' later cells in the row get style 17. Earlier cells keep the
-                                ' default style.
-                                If dr.Item(intColIndex).ToString.ToLower = ParentColumnName.ToLower Then
+                                ' A Nothing ParentColumnName matches no cell. Once a cell
+                                ' matches the parent name, it and all later cells in the row
+                                ' get style 17. Earlier cells keep the default style.
+                                If ParentColumnName IsNot Nothing AndAlso dr.Item(intColIndex).ToString.ToLower = ParentColumnName.ToLower Then
                                     myStr.Append(dr.Item(intColIndex).ToString()) 'Parent Columns
                                     ExcelCell.StyleIndex = 17UI
                                     IsExpRow = True
@@ -327,6 +325,7 @@ Partial Public Class CustomExcelExport
                                 Dim HeaderRow As New Row()
                                 ExcelReportwriter.WriteStartElement(HeaderRow)
                                 For Each dc As DataColumn In grd.Columns
+                                    If dc.Ordinal < ParentColumn Then Continue For
                                     Dim HeaderExcelCell As New Cell With {
                                         .DataType = CellValues.String
                                     }
@@ -343,6 +342,7 @@ Partial Public Class CustomExcelExport
                         Else
                             'this will mark the end of the function
                             WriteToLog(Err.Number.ToString(), "Exiting since there are no more sheets to fill data", MODULE_NAME, "AppendUserReportDatafromDataTable")
+                            ExcelReportwriter.WriteEndElement()
                             Return
                         End If
                     End If
