@@ -361,11 +361,14 @@ Partial Public Class CustomExcelExport
 
                         If Not IsReportInitialized Then
                             IsReportInitialized = True
-                            ' On follow-on sheets the header row has no style and does not
-                            ' stop at ColumnName, so it lists every column in Headers.
+                            ' On follow-on sheets the header row has no style and, like the
+                            ' first sheet, stops at ColumnName.
                             Dim HeaderRow As New Row()
                             ExcelReportwriter.WriteStartElement(HeaderRow)
                             For Each item As String In Headers
+                                If (String.Equals(item, ColumnName, StringComparison.InvariantCultureIgnoreCase)) Then
+                                    Exit For
+                                End If
                                 Dim cell As Cell = New Cell()
                                 cell.DataType = CellValues.String
                                 Dim cellValue As CellValue = New CellValue()
