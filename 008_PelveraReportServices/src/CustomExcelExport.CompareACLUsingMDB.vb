@@ -330,9 +330,11 @@ Partial Public Class CustomExcelExport
                             IsReportInitialized = True
                             Dim row = New Row()
                             ExcelReportwriter.WriteStartElement(row)
-                            ' This loop writes every header, including ColumnName and the ones
-                            ' after it, with no style index.
+                            ' This loop writes the headers up to ColumnName, with no style index.
                             For Each header In Headers
+                                If String.Equals(header, ColumnName, StringComparison.InvariantCultureIgnoreCase) Then
+                                    Exit For
+                                End If
                                 Dim cell = New Cell()
                                 cell.DataType = CellValues.String
                                 Dim value As New CellValue()
