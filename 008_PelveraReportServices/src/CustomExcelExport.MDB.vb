@@ -186,12 +186,12 @@ Partial Public Class CustomExcelExport
                 Dim newrow As New DocumentFormat.OpenXml.Spreadsheet.Row
                 ExcelReportwriter.WriteStartElement(newrow)
 
+                IsItemHighlightEnabled = False
+                IsFontHighlighted = False
+                IsbackColorHighlighted = False
                 For Each column As String In Headers
 
                     'Coloring down the row if a value specified is in the Column Headers Collection
-                    IsItemHighlightEnabled = False
-                    IsFontHighlighted = False
-                    IsbackColorHighlighted = False
                     If IsHighlightNeeded = True AndAlso Not IsNothing(ItemstoHighlightwithColor) Then
 
                         For Each ValueToHighLight As String In selectedGroup
@@ -324,7 +324,7 @@ Partial Public Class CustomExcelExport
 
 
                 'add item to highlight if applicable
-                If IsItemHighlightEnabled Then
+                If IsItemHighlightEnabled AndAlso ItemstoHighlightWithBackColor Is Nothing Then
                     ' The comment cell follows the data cells, under the "Highlight Comments"
                     ' header column.
                     Highlightcomments = GetHighlightcomments(IsGroupHighlightEnabled, IsPermissionEnabled, IsAccountEnabled)
@@ -386,6 +386,7 @@ Partial Public Class CustomExcelExport
                             For Each column As String In Headers
                                 Dim newcol As New DocumentFormat.OpenXml.Spreadsheet.Cell
                                 newcol.DataType = DocumentFormat.OpenXml.Spreadsheet.CellValues.String
+                                newcol.StyleIndex = 13
                                 Dim newcolval As New DocumentFormat.OpenXml.Spreadsheet.CellValue
                                 newcolval.Text = column
                                 newcol.Append(newcolval)
@@ -393,6 +394,15 @@ Partial Public Class CustomExcelExport
                                 newcol = Nothing : newcolval = Nothing
 
                             Next
+                            If IsHighlightNeeded = True And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightWithBackColor Is Nothing Then
+                                Dim newcol As New DocumentFormat.OpenXml.Spreadsheet.Cell
+                                newcol.DataType = DocumentFormat.OpenXml.Spreadsheet.CellValues.String
+                                Dim newcolval As New DocumentFormat.OpenXml.Spreadsheet.CellValue
+                                newcol.StyleIndex = 13
+                                newcolval.Text = "Highlight Comments"
+                                newcol.Append(newcolval)
+                                ExcelReportwriter.WriteElement(newcol)
+                            End If
                             newrowColums = Nothing
                             ExcelReportwriter.WriteEndElement()
                         End If
@@ -441,9 +451,10 @@ Partial Public Class CustomExcelExport
 
         Catch ex As Exception
 
-            ' Every exception is logged and swallowed, so the caller cannot tell a failed export
-            ' from a finished one. The writer may be left with elements still open.
+            ' Every exception is logged and passed on to the caller. The writer may be left with
+            ' elements still open.
             Call mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AppendDataReaderforMDB")
+            Throw
 
         End Try
 
