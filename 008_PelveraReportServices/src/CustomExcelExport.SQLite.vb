@@ -243,7 +243,7 @@ Or IsListContaningselectedAccounts(dataReader.Item(header).ToString, AccounttoHi
                     Else
                         'Use the Stored Column Cell Data fo Populating the Rows
                         If Groupbychanged = False Then
-                            If IncludeGrouping = True Then
+                            If IncludeGrouping = True AndAlso ColumnCells.Keys(iteratorIndex) = header AndAlso ColumnCells(header) = dataReader.Item(header).ToString Then
                                 myCellvalue.Text = ""
                                 myCell1.Append(myCellvalue)
                                 ExcelReportwriter.WriteElement(myCell1)
