@@ -81,9 +81,9 @@ Partial Public Class CustomExcelExport
                         ' we need the array to create cells...so instead of String.Join(),  we are using Select Function. 
                         Dim row As New Row()
                         ExcelReportwriter.WriteStartElement(row)
-                        ' Empty fields are dropped, so a line such as "a,,b" gives two cells and
-                        ' later values shift left one column.
-                        CSVline = CSVData.ReadLine().Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                        ' Empty fields are kept, so a line such as "a,,b" gives three cells and
+                        ' later values stay in their own columns.
+                        CSVline = CSVData.ReadLine().Split(New Char() {","c}, StringSplitOptions.None)
                         For Each CSVValue As String In CSVline.Select(Function(a) a)
                             Dim cell As New Cell()
                             cell.DataType = CellValues.String
@@ -114,6 +114,10 @@ Partial Public Class CustomExcelExport
                                     ExcelReportwriter.WriteStartElement(New Row())
                                 Else
                                     WriteToLog(Err.Number, "Exiting since there are no more sheets to fill data", MODULE_NAME, "ExportContentsToExcelUsingCSV")
+                                    ExcelReportwriter.WriteEndElement()
+                                    ExcelReportwriter.WriteEndElement()
+                                    ExcelReportwriter.WriteEndElement()
+                                    ExcelReportwriter.Close()
                                     Exit Sub
                                 End If
                             End If
