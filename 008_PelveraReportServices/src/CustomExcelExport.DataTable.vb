@@ -135,10 +135,6 @@ Partial Public Class CustomExcelExport
                             ExcelReportwriter.WriteEndElement()    '//Ends the Sheet data
                             ExcelReportwriter.Close()
                             InsertNewSheetAndUpdateSheetsIndex()
-                            worksheetPartItem = Items(StartIndex)
-                            ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                            ExcelReportwriter.WriteStartElement(New Worksheet())
-                            ExcelReportwriter.WriteStartElement(New SheetData())
                             If Not IsReportInitialized Then
                                 IsReportInitialized = True
                                 Dim xRow1 As New DocumentFormat.OpenXml.Spreadsheet.Row
@@ -195,9 +191,10 @@ Partial Public Class CustomExcelExport
                 End If
             Next
         Catch ex As Exception
-            ' Exceptions are logged and swallowed, so the caller is not told. The writer may be
+            ' Exceptions are logged and passed on to the caller. The writer may be
             ' left inside an open element.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AppendDataFromDataTable")
+            Throw
         End Try
 
 
@@ -231,7 +228,7 @@ Partial Public Class CustomExcelExport
 
             If names IsNot Nothing Then
 
-                For Each nm As DefinedName In names
+                For Each nm As DefinedName In names.Elements(Of DefinedName)().ToList()
                     ' Removes every defined name whose text contains sheetName followed by "!".
                     If nm.Text.Contains(sheetName & "!") Then
                         nm.Remove()
@@ -244,7 +241,7 @@ Partial Public Class CustomExcelExport
                 ' relId holds the numeric SheetId, which is what CalculationCell.SheetId refers
                 ' to.
                 Dim values = From chain In calcChain.CalculationChain.Descendants(Of CalculationCell)() Where chain.SheetId = relId
-                For Each v In values
+                For Each v In values.ToList()
                     v.Remove()
                 Next
 
@@ -283,7 +280,7 @@ Partial Public Class CustomExcelExport
 
             If definedNamesCollection IsNot Nothing Then
 
-                For Each definedName As DefinedName In definedNamesCollection
+                For Each definedName As DefinedName In definedNamesCollection.Elements(Of DefinedName)().ToList()
                     '// All defined names in Excel are absolute
 
                     If definedName.Text.Contains(sheetName & "!") Then
@@ -333,7 +330,7 @@ Partial Public Class CustomExcelExport
                 attributes.Add(New OpenXmlAttribute("min", Nothing, "1"))
                 attributes.Add(New OpenXmlAttribute("max", Nothing, ExcelColumnCount))
                 attributes.Add(New OpenXmlAttribute("width", Nothing, "25"))
-                attributes.Add(New OpenXmlAttribute("bestfit", Nothing, "1"))
+                attributes.Add(New OpenXmlAttribute("bestFit", Nothing, "1"))
 
                 ExcelReportwriter.WriteStartElement(New Spreadsheet.Column(), attributes)
                 ExcelReportwriter.WriteEndElement()
@@ -346,6 +343,7 @@ Partial Public Class CustomExcelExport
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "InsertNewSheetAndUpdateSheetsIndex")
+            Throw
         End Try
 
     End Sub
