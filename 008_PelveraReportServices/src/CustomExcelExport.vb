@@ -191,7 +191,7 @@ Partial Public Class CustomExcelExport
                 attributes.Add(New OpenXmlAttribute("min", Nothing, "1"))
                 attributes.Add(New OpenXmlAttribute("max", Nothing, CStr(ExcelColumnCount)))
                 attributes.Add(New OpenXmlAttribute("width", Nothing, "25"))
-                attributes.Add(New OpenXmlAttribute("bestfit", Nothing, "1"))
+                attributes.Add(New OpenXmlAttribute("bestFit", Nothing, "1"))
                 ExcelReportwriter.WriteStartElement(New Spreadsheet.Column(), attributes)
                 ExcelReportwriter.WriteEndElement()
                 ExcelReportwriter.WriteEndElement()
