@@ -314,6 +314,13 @@ Public Class CustomHTMLExport
                         End If
                         sb.Length = 0
                     Next
+                    If IsHighlightNeeded And ItemstoHighlightwithColor Is Nothing Then
+                        If flag Then
+                            .WriteLine("     <Td> <font color=red>" & GetHighlightcomments(IsItemstoHiglight, IsPermissionstoHighlight, IsAccounttoHighlight) & "</font></Td>")
+                        Else
+                            .WriteLine("     <Td> </Td>")
+                        End If
+                    End If
                     .WriteLine("    </Tr>")
 
                     count = count + 1
@@ -353,6 +360,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendDataReaderComparisonforSQL")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
@@ -1285,7 +1293,7 @@ Public Class CustomHTMLExport
                         ' Cells are written by column index, so hidden columns are included.
                         For i As Integer = 0 To objRecords.Columns.Count - 1
                             If objRecords.Columns.Count >= 1 Then
-                                If IsDBNull(oRow.Cells(i).Value.ToString) Then
+                                If oRow.Cells(i).Value Is Nothing OrElse IsDBNull(oRow.Cells(i).Value) Then
                                     sb.Append(Replace(Replace(Replace("", "<", "&lt;"), ">", "&gt;"), vbCrLf, "<Br/>"))
 
                                     If sb.ToString = "" Then sb.Append("&nbsp;")
@@ -1331,6 +1339,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendDataFromGridView")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
@@ -1468,7 +1477,7 @@ Public Class CustomHTMLExport
                     ' With both ParentColumnName and ChildColumnName, data cells start at column
                     ' 2; with the parent only, at column 1; with neither, at column 0. Cells
                     ' before columnnumfortext1 are never written.
-                    If ChildColumnName IsNot Nothing Or Not String.IsNullOrEmpty(ChildColumnName) Then
+                    If Not String.IsNullOrEmpty(ChildColumnName) Then
                         columnnumfortext1 = 2
                         columnnumfortext2 = 1
                     Else
