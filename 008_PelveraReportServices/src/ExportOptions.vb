@@ -372,6 +372,7 @@ Public Class ExportOptions
             End If
 
             If Not cnn Is Nothing Then
+                If cnn.state = 1 Then cnn.close()
                 cnn = Nothing
             End If
 
@@ -425,6 +426,7 @@ Public Class ExportOptions
             bDropTbl = False
         Finally
             If Not cnn Is Nothing Then
+                If cnn.state = 1 Then cnn.close()
                 cnn = Nothing
             End If
 
@@ -472,9 +474,11 @@ Public Class ExportOptions
             End If
 
             If Not String.IsNullOrEmpty(_exporSettingsInfo.ExportFormat) Then
-                ' A saved format that is not in the list leaves the combo without a selection.
+                ' A saved format that is not in the list falls back to the first item.
                 If cmbFileType.Items.Contains(_exporSettingsInfo.ExportFormat) Then
                     cmbFileType.Text = _exporSettingsInfo.ExportFormat
+                Else
+                    cmbFileType.Text = cmbFileType.Items(0).ToString
                 End If
             Else
                 cmbFileType.Text = cmbFileType.Items(0).ToString
