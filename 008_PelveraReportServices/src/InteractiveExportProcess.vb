@@ -250,7 +250,7 @@ Public Class InteractiveExportProcess
 
             Dim mdbcmd As New OleDb.OleDbCommand
 
-            Dim mdbReader As OleDb.OleDbDataReader
+            Dim mdbReader As OleDb.OleDbDataReader = Nothing
 
             'Used to get the Columnnames from Reader
             Dim dicReadername As New List(Of String)
@@ -264,6 +264,7 @@ Public Class InteractiveExportProcess
             objMDBconnection.ConnectionString = strFileName
             ' The connection has to be open before ExecuteReader below; the adapter does not use
             ' this connection.
+            Try
             objMDBconnection.Open()
             mdbcmd.Connection = objMDBconnection
 
@@ -285,8 +286,8 @@ Public Class InteractiveExportProcess
                 dicReadername.Add(objcolumn.ColumnName.ToString())
             Next
 
-            ' The exporter gets the data and the EndReportProcessing call only when the reader has
-            ' rows. For an empty result, the exporter started above is never ended.
+            ' The exporter gets the data only when the reader has
+            ' rows. For an empty result, the exporter started above is ended without data.
             If Not mdbReader Is Nothing Then
                 If mdbReader.HasRows Then
                     ' The reader is moved to the first row before being handed to the exporter.
@@ -302,7 +303,14 @@ Public Class InteractiveExportProcess
                         objExcelExportTemp.AppendDatareaderforMDB(mdbReader, dicReadername, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccountstoHighlight, Nothing)
                         objExcelExportTemp.EndReportProcessing("")
                     End If
-
+                Else
+                    If objExportSettingsInfo.ExportFormat = "HTML" Then
+                        objHTMLExportTemp.EndReportProcessing("")
+                    ElseIf objExportSettingsInfo.ExportFormat = "CSV" Then
+                        objCSVExportTemp.EndReportProcessing("")
+                    ElseIf objExportSettingsInfo.ExportFormat = "XLS" Or objExportSettingsInfo.ExportFormat = "XLSX" Then
+                        objExcelExportTemp.EndReportProcessing("")
+                    End If
                 End If
 
             End If
@@ -310,6 +318,10 @@ Public Class InteractiveExportProcess
             adapter.Dispose()
             tabledata = Nothing
             objMDBconnection.Close()
+            Finally
+                If mdbReader IsNot Nothing Then mdbReader.Close()
+                objMDBconnection.Close()
+            End Try
         Catch ex As Exception
             ' Failures from this method are logged under the name ExportFromGridView.
             WriteToLog(Err.Number, Err.Description, mSource, "ExportFromGridView")
@@ -432,6 +444,7 @@ Public Class InteractiveExportProcess
             ' This replaces the connection created above, which is never opened.
             sqlconnection = New SqlClient.SqlConnection(strFileName)
 
+            Try
             sqlconnection.Open()
             ' The adapter shares the open connection, so the query runs once here to collect
             ' column names and again through objCmd below for the rows. Fill leaves an already
@@ -476,6 +489,10 @@ Public Class InteractiveExportProcess
             tabledata.Dispose()
 
             sqlconnection.Close()
+            Finally
+                If sqlReader IsNot Nothing Then sqlReader.Close()
+                sqlconnection.Dispose()
+            End Try
 
         Catch ex As Exception
             ' Failures from this method are logged under the name ExportFromGridView.
