@@ -222,9 +222,9 @@ Optional ByVal blnRecordFormat As Boolean = False)
                 End If
                 If Not IsSQLFormatSelected Then
                     With objCustomformat
-                        ' The format object gets the caller's dictionary as passed, which can be
-                        ' Nothing, not the merged ReportHeaders with its "Report Name" entry.
-                        .ReportHeaders = ReportHeadervals
+                        ' The format object gets a copy of the merged ReportHeaders, including its
+                        ' "Report Name" entry.
+                        .ReportHeaders = New Dictionary(Of String, String)(ReportHeaders)
                         .ReportName = ReportName
                         .Productname = ApplicationName
                         .ProductVersion = ApplicationVersion
@@ -293,6 +293,8 @@ ErrorHandler:
     ''' <param name="ColumnName">A String, To specify for Column name</param>
     ''' <param name="grdData">A DataTable, To specify Datatable to be exported</param>
     Public Sub ExportReportsInteractivewithSQL(ByVal CustomformatObject As Object, ByVal SQLQuery As String, ByVal DatabaseName As String, ByVal SqlServername As String, ByVal AuthenticationMode As mGlob.AuthenticationMode, ByVal UserName As String, ByVal Password As String, Optional ByVal IsHighlightNeeded As Boolean = False, Optional ByVal ItemstoHighlightwithColor As Dictionary(Of String, String) = Nothing, Optional ByVal Columnkey As String = "", Optional ByVal ItemstoHiglight As List(Of String) = Nothing, Optional ByVal PermissionstoHighlight As List(Of String) = Nothing, Optional ByVal AccounttoHighlight As List(Of String) = Nothing, Optional ByVal IsCompareACLs As Boolean = False, Optional ByVal ItemstoHighlighwithBackColor As Dictionary(Of String, String) = Nothing, Optional ByVal ColumnName As String = "", Optional ByVal grdData As DataTable = Nothing)
+        Dim sqlDataReader As SqlDataReader = Nothing
+        Dim SQLConnection As New SqlConnection
         Try
             ' In evaluation mode this returns before connecting once the budget is used up.
             ' Nothing in this method increments EvalCounter.
@@ -306,9 +308,6 @@ ErrorHandler:
             mGlob.CurrentAuthMode = AuthenticationMode
             mGlob.strSqlQuery = SQLQuery
 
-            Dim sqlDataReader As SqlDataReader = Nothing
-
-            Dim SQLConnection As New SqlConnection
             Dim DatareaderColumnlist As New List(Of String)
             Dim connectionstring As String = String.Empty
             ' Any mode other than SQLAuthentication falls back to Windows integrated security.
@@ -362,9 +361,12 @@ ErrorHandler:
             ' The reader is closed before its connection.
             sqlDataReader.Close()
             SQLConnection.Close()
-            Cursor.Current = Cursors.WaitCursor
+            Cursor.Current = Cursors.Default
         Catch ex As Exception
             WriteToLog(Err.Number.ToString(), ex.Message, ModuleName, "ExportReportsInteractivewithSQL")
+        Finally
+            If sqlDataReader IsNot Nothing Then sqlDataReader.Close()
+            SQLConnection.Dispose()
         End Try
     End Sub
 
@@ -386,11 +388,12 @@ ErrorHandler:
     ''' <param name="grdDataTable">A DataTable, To specify Datatable to be exported</param>
     ''' <param name="IncludeGrouping">Boolean which specified "Include Grouping in Report" option is enabled/disabled.</param>
     Public Sub ExportReportsInteractivewithSQLite(ByVal CustomformatObject As Object, ByVal ApplicationDBFilename As String, ByVal StrQuery As String, Optional ByVal IsHighlightNeeded As Boolean = False, Optional ByVal ItemstoHighlightwithColor As Dictionary(Of String, String) = Nothing, Optional ByVal Columnkey As String = "", Optional ByVal ItemstoHiglight As List(Of String) = Nothing, Optional ByVal PermissionstoHighlight As List(Of String) = Nothing, Optional ByVal AccounttoHighlight As List(Of String) = Nothing, Optional ByVal IsCompareACLs As Boolean = False, Optional ByVal ItemstoHighlightwithBackColor As Dictionary(Of String, String) = Nothing, Optional ByVal ColumnName As String = "", Optional ByVal grdDataTable As DataTable = Nothing, Optional ByVal IncludeGrouping As Boolean = True)
+        Dim sqlDataconnection As SQLiteConnection = Nothing
+        Dim SQLiteReader As SQLiteDataReader = Nothing
         Try
             If IsEval AndAlso EvalCounter >= EVAL_RECORD_COUNT Then Exit Sub
-            Dim sqlDataconnection As New SQLiteConnection()
+            sqlDataconnection = New SQLiteConnection()
             Dim SQLiteCmd As New SQLiteCommand
-            Dim SQLiteReader As SQLiteDataReader
             Dim DatareadercolumnList As New List(Of String)
 
             Dim connectionstring As String = String.Empty
@@ -432,6 +435,9 @@ ErrorHandler:
             sqlDataconnection.Close()
         Catch ex As Exception
             WriteToLog(Err.Number.ToString(), ex.Message, ModuleName, "ExportReportsInteractivewithSQLite")
+        Finally
+            If SQLiteReader IsNot Nothing Then SQLiteReader.Close()
+            If sqlDataconnection IsNot Nothing Then sqlDataconnection.Dispose()
         End Try
     End Sub
 
@@ -468,11 +474,12 @@ ErrorHandler:
     ''' <param name="ColumnName">A String, To specify for Column name</param>
     ''' <param name="grdDataTable">A DataTable, To specify Datatable to be exported</param>
     Public Sub ExportReportsInteractivewithMDB(ByVal CustomformatObject As Object, ByVal MDBFilename As String, ByVal StrQuery As String, Optional ByVal IsHighlightNeeded As Boolean = False, Optional ByVal ItemstoHighlightwithColor As Dictionary(Of String, String) = Nothing, Optional ByVal Columnkey As String = "", Optional ByVal ItemstoHiglight As List(Of String) = Nothing, Optional ByVal PermissionstoHighlight As List(Of String) = Nothing, Optional ByVal AccounttoHighlight As List(Of String) = Nothing, Optional ByVal IsCompareACLs As Boolean = False, Optional ByVal ItemstoHighlightwithBackColor As Dictionary(Of String, String) = Nothing, Optional ByVal ColumnName As String = "", Optional ByVal grdDataTable As DataTable = Nothing)
+        Dim accessDataconnection As OleDbConnection = Nothing
+        Dim AcessdataReader As OleDbDataReader = Nothing
         Try
             If IsEval AndAlso EvalCounter >= EVAL_RECORD_COUNT Then Exit Sub
-            Dim accessDataconnection As New OleDbConnection
+            accessDataconnection = New OleDbConnection
             Dim AccessCmd As New OleDbCommand()
-            Dim AcessdataReader As OleDbDataReader
             Dim DatareadercolumnList As New List(Of String)
 
             Dim connectionstring As String = String.Empty
@@ -510,6 +517,9 @@ ErrorHandler:
             accessDataconnection.Close()
         Catch ex As Exception
             WriteToLog(Err.Number.ToString(), ex.Message, ModuleName, "ExportReportsInteractivewithMDB")
+        Finally
+            If AcessdataReader IsNot Nothing Then AcessdataReader.Close()
+            If accessDataconnection IsNot Nothing Then accessDataconnection.Dispose()
         End Try
     End Sub
     ''' <summary>
