@@ -170,6 +170,7 @@ l0:
             ' its own keyword.
             strConnecton = connBuilder.ConnectionString
             sqlconn = New SqlConnection(strConnecton)
+            Try
             sqlconn.Open()
             sqlCommand = New SqlCommand()
             sqlCommand.Connection = sqlconn
@@ -197,9 +198,10 @@ l0:
                     End If
                 End If
             End If
-            sqlreader.Close()
-
-            sqlconn.Close()
+            Finally
+                If sqlreader IsNot Nothing Then sqlreader.Close()
+                sqlconn.Close()
+            End Try
             Cursor.Current = Cursors.WaitCursor
 
         Catch ex As Exception
@@ -237,11 +239,12 @@ l0:
             connBuilder.DataSource = If(MDBFilename, String.Empty)
             strConnString = connBuilder.ConnectionString
             strCon.ConnectionString = strConnString
+            Dim reader As OleDbDataReader = Nothing
+            Try
             strCon.Open()
             cmd.Connection = strCon
             cmd.CommandText = StrQuery
             cmd.CommandType = CommandType.Text
-            Dim reader As OleDbDataReader
             ' The reader is forward-only, so the export object reads each row once as it receives
             ' it.
             reader = cmd.ExecuteReader()
@@ -261,8 +264,10 @@ l0:
                     End If
                 End If
             End If
-            reader.Close()
-            strCon.Close()
+            Finally
+                If reader IsNot Nothing Then reader.Close()
+                strCon.Close()
+            End Try
 
         Catch ex As Exception
             WriteToLog(Err.Number.ToString, ex.Message, strFileName, "ScheduleReportExportMDB")
