@@ -79,6 +79,7 @@ Namespace Pelvera.ADChangeTracker.Collector
 #End Region
         Private USNValue As Int64
         Private SQLTableName As String
+        Private m_CollectionFailed As Boolean
         Private UpdateProgress As OnCollectionChangeEventHandler
         Private stbColumnDefinition As StringBuilder
         ''' <summary>
@@ -141,6 +142,10 @@ Namespace Pelvera.ADChangeTracker.Collector
 
             Dim ErrorDescription As String = ""
             If Pelvera.ADChangeTracker.Common.Database.OpenSQLConnection(dbName, SqlConn, serverName, ErrorDescription) = True Then
+                ' The USN is read from the host before collection and, when every search succeeded,
+                ' saved per domain and host pair, so the next run filters from this value.
+                Dim highestusnValue As Long = GetHighestUSNValue(m_HostName, m_UserName, m_Password)
+                m_CollectionFailed = False
                 'Drop the table if already exists
                 If Pelvera.ADChangeTracker.Common.Database.DoesTableExistsInDatabase(SqlConn, SQLTableName) = True Then
                     ' The table is rebuilt on every run, so it only holds objects found by this
@@ -151,12 +156,12 @@ Namespace Pelvera.ADChangeTracker.Collector
 
 
                 'from the given Audit scope Selected Container list and their descendents, get the directoryEntry object and call the method to get the object details 
-                If m_AuditingScope IsNot Nothing AndAlso m_AuditingScope.Length >= 0 Then
+                If m_AuditingScope IsNot Nothing AndAlso m_AuditingScope.Length > 0 Then
 
                     For i As Integer = 0 To m_AuditingScope.Length - 1
                         ou = "LDAP://" & m_HostName & "/" & m_AuditingScope(i)
 
-                        If (Not String.IsNullOrEmpty(ou)) Then
+                        If (Not String.IsNullOrEmpty(m_AuditingScope(i))) Then
                             'from the given Audit scope Selected Container list and their descendents get the details
                             GetAllADObjectDetails(filterString, ou, m_IncludeSubContainers(i), SqlConn)
                         End If
@@ -184,11 +189,9 @@ Namespace Pelvera.ADChangeTracker.Collector
                         GetAllADObjectDetails(filterString, ou, True, SqlConn)
                     End If
                 End If
-                ' The USN is read from the host after collection and saved per domain and host
-                ' pair, so the next run filters from this value.
-                Dim highestusnValue As Long = GetHighestUSNValue(m_HostName, m_UserName, m_Password)
-
-                SaveHighestUSNSettings(m_DomainName, m_HostName, highestusnValue, Now)
+                If Not m_CollectionFailed Then
+                    SaveHighestUSNSettings(m_DomainName, m_HostName, highestusnValue, Now)
+                End If
 
                 Pelvera.ADChangeTracker.Common.Database.CloseSQLCOnnection(SqlConn)
             End If
@@ -233,7 +236,10 @@ Namespace Pelvera.ADChangeTracker.Collector
                     CObj(objSearcher).Tombstone = True
                     CObj(objSearcher).SecurityMasks = SecurityMasks.Owner Or SecurityMasks.Group Or SecurityMasks.Dacl Or SecurityMasks.Sacl
                 End If
+                Err.Clear()
                 objResults = objSearcher.FindAll()
+                Dim resultCount As Integer = objResults.Count
+                If Err.Number <> 0 Then m_CollectionFailed = True
                 If (objResults IsNot Nothing AndAlso objResults.Count > 0) Then
                     ' lstDistinctPropertyNames is replaced inside this call, so its Nothing value
                     ' above is never used.
@@ -262,6 +268,11 @@ Namespace Pelvera.ADChangeTracker.Collector
                     objResults = Nothing
 
                 End If
+                If objResults IsNot Nothing Then objResults.Dispose()
+                objSearcher.Dispose()
+                de.Dispose()
+            Else
+                m_CollectionFailed = True
             End If
 
         End Sub
@@ -784,6 +795,7 @@ ErrorHandler:
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                     For Each dr In dt.Rows
                         strName = dr("LDAP Name").ToString()
+                        strLastColumnNameWorkedOn = strName
                         If objList.Exists(AddressOf GetLastColumnNameExists) = False Then
                             objList.Add(dr("LDAP Name").ToString())
                         End If
