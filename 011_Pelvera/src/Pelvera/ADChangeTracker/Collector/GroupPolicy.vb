@@ -344,6 +344,7 @@ Public Class GroupPolicy
                 End If
             End If
         Catch ex As Exception
+            Pelvera.ADChangeTracker.Common.Utilities.WriteToLog(strClassName, "LookUpNewlyAddedGPO", ex.Message, 0, "")
             Return ""
         End Try
     End Function
@@ -551,7 +552,7 @@ Public Class GroupPolicy
                                 ' cells are compared by column position, not by caption.
                                 If dt_back.Columns.Count > 1 Then
                                     If dt.Columns.Count > 1 Then
-                                        For k = 0 To dt_back.Columns.Count - 1
+                                        For k = 0 To Math.Min(dt_back.Columns.Count, dt.Columns.Count) - 1
                                             sOldValue = dt_back.Rows(i)(k).ToString
                                             sNewValue = dt.Rows(j)(k).ToString()
 
@@ -689,8 +690,8 @@ Public Class GroupPolicy
                 End If
             End If
             ' The heading is the container's sibling, so its ancestors are the container's own
-            ' ancestors. The search therefore continues upward from there.
-            xCNode = GetImmediateContainerParentNode(xCNode.PreviousSibling)
+            ' ancestors. The search therefore continues upward from the container itself.
+            xCNode = GetImmediateContainerParentNode(xCNode)
         Loop
         Return s
     End Function
@@ -761,6 +762,8 @@ Public Class GroupPolicy
                         dtclone.Columns.Add(tNode.FirstChild().InnerText())
                         If tNode.FirstChild().NextSibling() IsNot Nothing Then
                             newList.Add(tNode.FirstChild().NextSibling().InnerText())
+                        Else
+                            newList.Add("")
                         End If
                     End If
                 Next
