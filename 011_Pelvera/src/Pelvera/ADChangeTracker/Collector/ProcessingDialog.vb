@@ -100,6 +100,10 @@ Namespace Pelvera.ADChangeTracker.Collector
             ' new instance.
             If gblnISDialogShownFirstTime = False Then
                 gblnISDialogShownFirstTime = True
+                ' A modeless form closed by CloseDialog is disposed and cannot be shown again.
+                If objProgressDlg.IsDisposed Then
+                    objProgressDlg = New frmProgressDialog
+                End If
             Else
                 objProgressDlg.Close()
                 Dim obj As frmProgressDialog
