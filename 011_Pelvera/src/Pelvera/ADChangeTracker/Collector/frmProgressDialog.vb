@@ -13,7 +13,10 @@ Public Class frmProgressDialog
     End Sub
     Dim gShownOnce As Boolean
     Public gProcessingInfo As ProcessingDialog  'object
-    Private Sub cmdCancel_Click(ByVal EventSender As System.Object, ByVal EventArgs As System.EventArgs)
+    Private Sub cmdCancel_Click(ByVal EventSender As System.Object, ByVal EventArgs As System.EventArgs) Handles cmdCancel.Click
+        Me.BackgroundWorker1.WorkerSupportsCancellation = True
+        Me.BackgroundWorker1.CancelAsync()
+        RaiseEvent OnCancelClicked()
         Me.DialogResult = DialogResult.Cancel
         Me.Close()
     End Sub
@@ -58,7 +61,11 @@ Public Class frmProgressDialog
         ' The routine must be a public, parameterless method on the collector object; a missing or
         ' overloaded name makes this fail, and the error reaches RunWorkerCompleted.
         lMethodInfo = lType.GetMethod(gProcessingInfo.CallBackProcedureName)
-        lMethodInfo.Invoke(gProcessingInfo.DataCollectorObject, Nothing)
+        Try
+            object_DoWorkEventArgs.Result = lMethodInfo.Invoke(gProcessingInfo.DataCollectorObject, Nothing)
+        Catch ex As System.Reflection.TargetInvocationException When ex.InnerException IsNot Nothing
+            Throw ex.InnerException
+        End Try
         ' Cancellation is checked only after the routine returns; the routine itself is never
         ' interrupted here.
         If lBGWorker.CancellationPending Then
