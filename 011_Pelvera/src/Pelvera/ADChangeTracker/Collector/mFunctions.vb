@@ -154,7 +154,12 @@ Public Module mFunctions
             Dim strADsPath As String = "LDAP://" & DomainControllerName & "/rootDSE"
 
             If OpenDirectoryEntryObject(strADsPath, UserName, Password, AuthenticationTypes.Secure, objDomainControllerDirectoryEntry) Then
-                strFunctionalLevel = objDomainControllerDirectoryEntry.Properties("domainControllerFunctionality").Item(0).ToString()
+                Try
+                    strFunctionalLevel = objDomainControllerDirectoryEntry.Properties("domainControllerFunctionality").Item(0).ToString()
+                Finally
+                    objDomainControllerDirectoryEntry.Close()
+                    objDomainControllerDirectoryEntry.Dispose()
+                End Try
 
                 ' The number comes back as text; any value not listed, including higher levels,
                 ' gives Unknown.
@@ -210,6 +215,7 @@ Public Module mFunctions
 
             If Utilities.GetDefaultNamingContext(strHostName, strUserName, strPassword, strDefaultNamingContext) Then
                 If OpenDirectoryEntryObject(strDefaultNamingContext, strUserName, strPassword, AuthenticationTypes.Secure, objDirectoryEntry) Then
+                    Try
                     ' A caller-supplied strFilter replaces the objectGUID filter entirely.
                     If OpenDirectorySearcher(objDirectoryEntry, SearchScope.Subtree, {"name", "cn", "distinguishedname", "ADsPath"}, IIf(strFilter Is Nothing, "(objectGUID=" & strGuidStringSddl & ")", strFilter), objDirectorySearcher) Then
                         If ISTombStone = True Then
@@ -226,6 +232,11 @@ Public Module mFunctions
                             End If
                         End If
                     End If
+                    Finally
+                        If objDirectorySearcher IsNot Nothing Then objDirectorySearcher.Dispose()
+                        objDirectoryEntry.Close()
+                        objDirectoryEntry.Dispose()
+                    End Try
                 End If
             End If
 
@@ -246,7 +257,7 @@ Public Module mFunctions
     ''' </summary>
     Public Function FindAllDomainControllers(ByVal strHostName As String, ByVal strUserName As String, ByVal strPassowrd As String) As String()
         Try
-            Dim objSearchResultCollection As SearchResultCollection
+            Dim objSearchResultCollection As SearchResultCollection = Nothing
             Dim objSearchResult As SearchResult
             Dim objDirectoryEntry As DirectoryEntry = Nothing
             Dim objDirectorySearcher As DirectorySearcher = Nothing
@@ -259,6 +270,7 @@ Public Module mFunctions
             Utilities.GetDefaultNamingContext(strHostName, strUserName, strPassowrd, strDefaultNamingContext)
             If String.IsNullOrEmpty(strDefaultNamingContext) = False Then
                 If OpenDirectoryEntryObject(strDefaultNamingContext, strUserName, strPassowrd, AuthenticationTypes.Secure, objDirectoryEntry) Then
+                    Try
                     If OpenDirectorySearcher(objDirectoryEntry, SearchScope.Subtree, {"name", "cn"}, strFilter, objDirectorySearcher) Then
                         objSearchResultCollection = objDirectorySearcher.FindAll()
                         If objSearchResultCollection IsNot Nothing Then
@@ -276,8 +288,12 @@ Public Module mFunctions
                             objSearchResultCollection.Dispose()
                         End If
                     End If
+                    Finally
+                    If objSearchResultCollection IsNot Nothing Then objSearchResultCollection.Dispose()
+                    If objDirectorySearcher IsNot Nothing Then objDirectorySearcher.Dispose()
                     objDirectoryEntry.Close()
                     objDirectoryEntry.Dispose()
+                    End Try
                 End If
             End If
             Return strAllDomaincontrollerList
@@ -332,6 +348,8 @@ Public Module mFunctions
             GetDnsDomainName = False
             Utilities.WriteToLog(MODULE_NAME, "GetDnsDomainName", ex.Message, 0L, "")
         Finally
+            If objDefaultNamingContextDirectoryEntry IsNot Nothing Then objDefaultNamingContextDirectoryEntry.Dispose()
+            If objRootDSEDirectoryEntry IsNot Nothing Then objRootDSEDirectoryEntry.Dispose()
             objDefaultNamingContextDirectoryEntry = Nothing
         End Try
     End Function
