@@ -868,9 +868,11 @@ Public Class Audit
                         dtTable.Dispose()
                     End If
 
+                End If
+
+                If (Not dataReader Is Nothing) Then
                     dataReader.Close()
                     dataReader = Nothing
-
                 End If
 
             Else
@@ -1296,7 +1298,10 @@ Public Class Audit
             Dim IsGPOSnapShotExists As Boolean = False
             Dim ConnectionObject As System.Data.SqlClient.SqlConnection = Nothing
 
-            CheckandClearTableContens(ConnectionObject, GetTableName(_DomainName, "ADCT_GPOCH")) 'Empty GPOCH Table
+            If (Pelvera.ADChangeTracker.Common.Database.OpenSQLConnection(Utilities.SQLDBName, ConnectionObject, "TakeGPOSnapShot", "")) Then
+                CheckandClearTableContens(ConnectionObject, GetTableName(_DomainName, "ADCT_GPOCH")) 'Empty GPOCH Table
+                Pelvera.ADChangeTracker.Common.Database.CloseSQLCOnnection(ConnectionObject)
+            End If
 
             Dim BackupPath_GPO As String = Product.ApplicationSettingsPath("GPOs Backup")
 
@@ -1580,7 +1585,11 @@ Public Class Audit
             Dim _wService As WindowsService = Nothing
 
             _wService = New WindowsService("ADCT Listener Service")
-            Return _wService.Description
+            Try
+                Return _wService.Description
+            Finally
+                _wService.Dispose()
+            End Try
         End Get
     End Property
 
