@@ -25,6 +25,7 @@ Public Class AuditingInfoBase
                     If Database.OpenSQLConnection(Utilities.SQLDBName, cn, "CheckDB") Then
                         Dim names As List(Of String) = Database.GetAllTableNamesinDB(cn)
                         names.Clear()
+                        cn.Close()
                         flag = True
                     End If
                 End If
@@ -33,7 +34,7 @@ Public Class AuditingInfoBase
             Return flag
         Catch ex As Exception
             Utilities.WriteToLog(ClassName, "CheckDB", ex.Message)
-            Return True
+            Return False
         End Try
     End Function
 
@@ -55,7 +56,7 @@ Public Class AuditingInfoBase
     End Structure
 
     Private Declare Unicode Function NetWkstaGetInfo Lib "netapi32.dll" (ByVal Server As String, ByVal Level As Integer, ByRef BufPtr As IntPtr) As Integer
-    Private Declare Unicode Function NetApiBufferFree Lib "netapi32.dll" (ByRef Buffer As IntPtr) As Long
+    Private Declare Unicode Function NetApiBufferFree Lib "netapi32.dll" (ByVal Buffer As IntPtr) As Long
     Private Declare Auto Function WNetCancelConnection2 Lib "mpr.dll" (ByVal name As String, ByVal flags As Integer, ByVal force As Boolean) As Integer
     Private Declare Auto Function WNetAddConnection3 Lib "mpr.dll" (ByVal hwndOwner As IntPtr, <MarshalAs(UnmanagedType.Struct)> ByRef lpNetResource As NETRESOURCE, ByVal lpPassword As String, ByVal lpUsername As String, ByVal dwFlags As Integer) As Integer
 
@@ -127,9 +128,11 @@ Public Class AuditingInfoBase
             ' credentials.
             Dim ReturnValue As Integer = NetWkstaGetInfo(ServerName, 100, buf)
             Dim ShareErrorCode As Integer
+            Dim Mapped As Boolean = False
 
             If ReturnValue = 5 Then
                 Call MapNetworkPath(ServerName, UserName, Password, ShareErrorCode)
+                Mapped = True
                 ReturnValue = NetWkstaGetInfo(ServerName, 100, buf)
             End If
 
@@ -154,7 +157,7 @@ Public Class AuditingInfoBase
 
             target = Nothing
 
-            If ReturnValue = 0 Then
+            If ReturnValue = 0 OrElse Mapped Then
                 UnMapNetworkPath(ServerName, ShareErrorCode)
             End If
 
