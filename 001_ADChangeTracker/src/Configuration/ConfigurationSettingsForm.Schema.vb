@@ -508,6 +508,7 @@ Partial Class ConfigurationSettingsForm
         Dim strMode As String = [String].Empty
         Try
             objfrmDCSelection = New frmDCSelection(SharedDefinitions.SettingsCategory.DomainSettings)
+            Using objfrmDCSelection
             If objselectedObject IsNot Nothing Then
                 strMode = "Edit"
                 objDCSelection = objselectedObject
@@ -520,6 +521,7 @@ Partial Class ConfigurationSettingsForm
                     Return objDCSelection
                 End If
             End With
+            End Using
         Catch ex As Exception
             Utilities.WriteToLog("frmConfigurationSettings", "GetAuthenticatedDCInfo", ex.Message, 0)
         End Try

@@ -542,13 +542,14 @@ Partial Friend Class ConfigurationSettingsForm
         End If
         drConSts.Cells(0).Value = domainSelectionObject.DomainName
         drConSts.Cells(1).Value = domainSelectionObject.DCName
-        ' An empty scope means the whole domain. No Tag is set, and reading the row back gives a
+        ' An empty scope means the whole domain. The Tag is cleared, and reading the row back gives a
         ' Nothing scope.
         If Not String.IsNullOrEmpty(domainSelectionObject.AuditingScope) Then
             drConSts.Cells(2).Value = "Specific OU(s)"
             drConSts.Cells(2).Tag = domainSelectionObject.AuditingScope
         Else
             drConSts.Cells(2).Value = "Entire Domain"
+            drConSts.Cells(2).Tag = Nothing
         End If
         drConSts.Cells(3).Value = domainSelectionObject.UserName
         ' Without AuthInfo both Tag and text are cleared, so an edit can never keep an earlier
