@@ -79,10 +79,10 @@ Friend Class ConfigurationWizardForm
         End If
 
         currentView = e.View
-        Me.BannerTitleLabel.Text = stepNumber & currentView.Title
-        Me.BannerDescriptionLabel.Text = currentView.Description
 
         If Not currentView Is Nothing Then
+            Me.BannerTitleLabel.Text = stepNumber & currentView.Title
+            Me.BannerDescriptionLabel.Text = currentView.Description
             Dim wizardView As Pelvera.Windows.Application.UI.IWizardViewTransition
 
             ' Every view must implement IWizardViewTransition, because the button states come only
