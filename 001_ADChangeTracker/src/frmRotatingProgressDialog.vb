@@ -276,7 +276,7 @@ Public Class frmRotatingProgressDialog
                                 .PrinterName = CStr(drwSetting("Printer"))
                                 ' Page setup is read only when a page height is stored; otherwise
                                 ' PapersSize is not set here.
-                                If String.IsNullOrEmpty(CStr(drwSetting("Page Height"))) = False Then
+                                If String.IsNullOrEmpty(Convert.ToString(drwSetting("Page Height"))) = False Then
                                     .PagesSetupInfo.IsLandScape = CBool(drwSetting("IsLandscape Mode"))
                                     .PagesSetupInfo.MarginRegion = New System.Drawing.Printing.Margins(CInt(drwSetting("Page Left Margin")), CInt(drwSetting("Page Right Margin")), CInt(drwSetting("Page Top Margin")), CInt(drwSetting("Page Bottom Margin")))
                                     .PagesSetupInfo.PapersSize = New System.Drawing.Printing.PaperSize()

@@ -1079,7 +1079,7 @@ Public NotInheritable Class Utilities
 							.PrinterName = CStr(rowTaskExportSettings("Printer"))
 							' Page setup is applied only when Page Height is non-empty.
 							' Otherwise the existing PagesSetupInfo is kept as it is.
-							If Not String.IsNullOrEmpty(CStr(rowTaskExportSettings("Page Height"))) Then
+							If Not String.IsNullOrEmpty(Convert.ToString(rowTaskExportSettings("Page Height"))) Then
 								.PagesSetupInfo.IsLandScape = CBool(rowTaskExportSettings("IsLandscape Mode"))
 								' The Margins constructor takes left, right, top and bottom in
 								' that order, which differs from the column order in the file.

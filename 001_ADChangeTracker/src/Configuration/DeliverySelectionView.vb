@@ -90,7 +90,7 @@ Partial Friend Class DeliverySelectionView
                     .PrinterName = rows(idx).Item("Printer").ToString()
 
                     '  Added 1.8buildp2 for page setup info
-                    If Not String.IsNullOrEmpty(rows(idx).Item("Page Height")) Then
+                    If Not String.IsNullOrEmpty(Convert.ToString(rows(idx).Item("Page Height"))) Then
                         .PagesSetupInfo._isLandscape = rows(idx).Item("IsLandscape Mode")
                         .PagesSetupInfo._margins = _
                             New Printing.Margins(rows(idx).Item("Page Left Margin"),
