@@ -322,10 +322,6 @@ Partial Public Class CustomExcelExport
 
                         InsertNewSheetAndUpdateSheetsIndex()
 
-                        worksheetPartItem = Items(CInt(StartIndex))
-                        ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                        ExcelReportwriter.WriteStartElement(New Worksheet())
-                        ExcelReportwriter.WriteStartElement(New SheetData())
                         If Not IsReportInitialized Then
                             IsReportInitialized = True
                             Dim row = New Row()

@@ -354,10 +354,6 @@ Partial Public Class CustomExcelExport
                         ExcelReportwriter.WriteEndElement()
                         ExcelReportwriter.Close()
                         InsertNewSheetAndUpdateSheetsIndex()
-                        worksheetPartItem = Items(StartIndex)
-                        ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                        ExcelReportwriter.WriteStartElement(New Worksheet())
-                        ExcelReportwriter.WriteStartElement(New SheetData())
 
                         If Not IsReportInitialized Then
                             IsReportInitialized = True

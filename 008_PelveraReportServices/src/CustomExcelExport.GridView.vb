@@ -280,10 +280,6 @@ Partial Public Class CustomExcelExport
                                 ExcelReportwriter.WriteEndElement()
                                 ExcelReportwriter.Close()
                                 InsertNewSheetAndUpdateSheetsIndex()
-                                worksheetPartItem = Items.Item(StartIndex)
-                                ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                                ExcelReportwriter.WriteStartElement(New Worksheet())
-                                ExcelReportwriter.WriteStartElement(New SheetData())
                                 If IsReportInitialized = False Then
                                     IsReportInitialized = True
                                     'Output column headers

@@ -366,10 +366,6 @@ Partial Public Class CustomExcelExport
 
                         InsertNewSheetAndUpdateSheetsIndex()
 
-                        worksheetPartItem = Items(CInt(StartIndex))
-                        ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                        ExcelReportwriter.WriteStartElement(New Worksheet())
-                        ExcelReportwriter.WriteStartElement(New SheetData())
 
                         '#Region "Appending Column Information - Headers" '3rd Iteration on new worksheet
 

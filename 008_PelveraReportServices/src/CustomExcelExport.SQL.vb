@@ -335,10 +335,6 @@ Partial Public Class CustomExcelExport
                         ExcelReportwriter.Close()
                         InsertNewSheetAndUpdateSheetsIndex()
 
-                        worksheetPartItem = Items(CInt(StartIndex))
-                        ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                        ExcelReportwriter.WriteStartElement(New Worksheet())
-                        ExcelReportwriter.WriteStartElement(New SheetData())
                         If IsReportInitialized = False Then
                             IsReportInitialized = True
                             Dim initrowelement = New DocumentFormat.OpenXml.Spreadsheet.Row()

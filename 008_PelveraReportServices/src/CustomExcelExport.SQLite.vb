@@ -313,10 +313,6 @@ Or IsListContaningselectedAccounts(dataReader.Item(header).ToString, AccounttoHi
 
                         'Create WorkSheet
                         InsertNewSheetAndUpdateSheetsIndex()
-                        worksheetPartItem = Items.Item(StartIndex)
-                        ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                        ExcelReportwriter.WriteStartElement(New Worksheet())
-                        ExcelReportwriter.WriteStartElement(New SheetData())
 
                         If Not IsReportInitialized Then
                             IsReportInitialized = True

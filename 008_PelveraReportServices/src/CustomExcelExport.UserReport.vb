@@ -309,10 +309,6 @@ Partial Public Class CustomExcelExport
                             ExcelReportwriter.WriteEndElement()
                             ExcelReportwriter.Close()
                             InsertNewSheetAndUpdateSheetsIndex()
-                            worksheetPartItem = Items(CInt(StartIndex))
-                            ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-                            ExcelReportwriter.WriteStartElement(New Worksheet())
-                            ExcelReportwriter.WriteStartElement(New SheetData())
 
                             ' this will add header items to the next Worksheet.
                             ' if the report wasn't previously initialized before
