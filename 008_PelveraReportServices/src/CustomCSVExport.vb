@@ -253,6 +253,7 @@ Public Class CustomCSVExport
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendDataReaderforSQL")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
     End Sub
 
@@ -396,6 +397,7 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendDatareaderforSQLite")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
 
     End Sub
@@ -519,6 +521,7 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendDataReaderforMDB")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
 
 
@@ -735,6 +738,7 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendDataReaderforSQL")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
     End Sub
 
@@ -926,6 +930,7 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendDataReaderforMDB")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
     End Sub
 
@@ -1048,6 +1053,7 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendDataFromGridView")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
     End Sub
 
@@ -1117,6 +1123,8 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendDataFromGridView")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
+            Throw
         End Try
     End Sub
 
@@ -1286,6 +1294,7 @@ Public Class CustomCSVExport
             CSVWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, m, "AppendUserReportDataFromGridView")
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
     End Sub
 

@@ -572,6 +572,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendDataReaderComparisonforMDB")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 #End Region
@@ -767,6 +768,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendDataReaderforMDB")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
@@ -952,6 +954,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendDataReaderforSql")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
@@ -1133,6 +1136,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendDatareaderforSQLite")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
     ''' <summary>
@@ -1426,6 +1430,8 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendDataFromGridView")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
+            Throw
         End Try
     End Sub
 
@@ -1681,6 +1687,7 @@ Public Class CustomHTMLExport
             HTMLWriter.Close()
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "AppendUserReportDataFromGridView")
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Sub
 
