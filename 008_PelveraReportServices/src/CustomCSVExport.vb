@@ -1015,12 +1015,12 @@ Public Class CustomCSVExport
 
                         For colCount As Integer = 0 To grd.Columns.Count - 1
                             If grd.Columns.Count >= 1 Then
-                                If dr.Cells(colCount).Value.ToString().Contains(vbCrLf) Then
+                                If Convert.ToString(dr.Cells(colCount).Value).Contains(vbCrLf) Then
                                     Dim strval As String = String.Empty
-                                    strval = dr.Cells(colCount).Value.ToString().Replace(vbCrLf, " ").Replace(Chr(34), Chr(34) & Chr(34))
+                                    strval = Convert.ToString(dr.Cells(colCount).Value).Replace(vbCrLf, " ").Replace(Chr(34), Chr(34) & Chr(34))
                                     line.Append(DblQuotes(strval)).Append(",")
                                 Else
-                                    line.Append(DblQuotes(dr.Cells(colCount).Value.ToString().Replace(Chr(34), Chr(34) & Chr(34)))).Append(",")
+                                    line.Append(DblQuotes(Convert.ToString(dr.Cells(colCount).Value).Replace(Chr(34), Chr(34) & Chr(34)))).Append(",")
                                 End If
                             End If
                         Next
@@ -1167,7 +1167,7 @@ Public Class CustomCSVExport
                     ChildExpanderIndex = grd.Columns.IndexOf(ChildExpanderName)
                 End If
                 If ParentColumnName IsNot Nothing Or Not String.IsNullOrEmpty(ParentColumnName) Then
-                    If ChildColumnName IsNot Nothing Or Not String.IsNullOrEmpty(ChildColumnName) Then
+                    If Not String.IsNullOrEmpty(ChildColumnName) Then
                         ' The group tests read fixed positions. With a child column, the parent
                         ' value is at column 2 and the child at column 1. With only a parent, the
                         ' parent is at column 1. Without ParentColumnName, both stay at 0.

@@ -107,7 +107,7 @@ Partial Public Class CustomExcelExport
             End If
 
             If ParentColumnName IsNot Nothing Or Not String.IsNullOrEmpty(ParentColumnName) Then
-                If ChildColumnName IsNot Nothing Or Not String.IsNullOrEmpty(ChildColumnName) Then
+                If Not String.IsNullOrEmpty(ChildColumnName) Then
                     ' With both column names, the parent marker is read from column 2 and the
                     ' child marker from column 1. ParentColumn is also the first column
                     ' written in data rows, so columns 0 and 1 are left out.

@@ -1493,8 +1493,7 @@ Public Class CustomHTMLExport
 
                 End If
 
-                ' ParentColumnName must not be Nothing once rows exist. Every row compares cells
-                ' against it, and a Nothing value throws into the catch and ends the export.
+                ' A Nothing ParentColumnName matches no cell.
                 For Each oRow As Data.DataRow In objRecords.Rows
 
                     Dim parentvalue As Boolean = False
@@ -1607,7 +1606,7 @@ Public Class CustomHTMLExport
                                 ' This if condition will skip for the first two values because of groupby values
 
                                 If i > 1 Then
-                                    If oRow(i).ToString().ToLower = ParentColumnName.ToLower() Then
+                                    If ParentColumnName IsNot Nothing AndAlso oRow(i).ToString().ToLower = ParentColumnName.ToLower() Then
 
                                         .WriteLine("    <Td style=background-color:Lavender;white-space:nowrap;font-family:Calibri;><font size=3><b>" + sb.ToString() + "</b></font></Td>")
                                         parentvalue = True
@@ -1637,7 +1636,7 @@ Public Class CustomHTMLExport
                                     ' Once a cell equals ParentColumnName, that cell and every
                                     ' later cell in the row are shaded Lavender and bold. The cell
                                     ' at columnnumfortext1 does not wrap.
-                                    If oRow(i).ToString().ToLower = ParentColumnName.ToLower() Then
+                                    If ParentColumnName IsNot Nothing AndAlso oRow(i).ToString().ToLower = ParentColumnName.ToLower() Then
                                         .WriteLine("     <Td style=background-color:Lavender;white-space:nowrap;font-family:Calibri;><font size=3><b>" + sb.ToString() + "</b></font></Td>")
                                         parentvalue = True
                                     ElseIf parentvalue = True Then
