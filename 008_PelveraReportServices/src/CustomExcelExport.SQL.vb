@@ -149,13 +149,12 @@ Partial Public Class CustomExcelExport
                 Dim ColumnIndex As Integer
                 Dim row = New DocumentFormat.OpenXml.Spreadsheet.Row()
                 ExcelReportwriter.WriteStartElement(row)
+                ' These flags are reset once for each row, so a match in any column is kept.
+                IsHighlight = False
+                IsColorExists = False
+                IsValueExists = False
                 For Each Header In Headers
 
-                    ' These flags are reset for every column. After the loop they describe only
-                    ' the last column examined, or the column that stopped the scan below.
-                    IsHighlight = False
-                    IsColorExists = False
-                    IsValueExists = False
                     If IsHighlightNeeded = True AndAlso Not IsNothing(ItemstoHighlightwithColor) Then
                         For Each Value As String In ColorHighlights
                             If IsListContaningValue(dataReader(Header).ToString, Value, Header, Columnkey, Iscontains) Then
@@ -297,7 +296,7 @@ Partial Public Class CustomExcelExport
                 Next
                 ' The comment cell sits after the last data column, under the "Highlight Comments"
                 ' heading.
-                If IsHighlight = True Then
+                If IsHighlight = True AndAlso ItemstoHighlightwithColor Is Nothing AndAlso ItemstoHighlightwithBackColor Is Nothing Then
                     CommentstoHighlight = GetHighlightcomments(IsHighlightUser, Ishighlightpermission, IsHighlightaccount)
                     If Not String.IsNullOrEmpty(CommentstoHighlight) Then
                         Dim highlightcell = New DocumentFormat.OpenXml.Spreadsheet.Cell()
@@ -341,11 +340,12 @@ Partial Public Class CustomExcelExport
                             ExcelReportwriter.WriteStartElement(initrowelement)
 
 
-                            ' Headings on continuation sheets carry no style index and have no
-                            ' "Highlight Comments" column.
+                            ' Headings on continuation sheets are styled like the first sheet's,
+                            ' with the same "Highlight Comments" column.
                             For Each Headerkey In Headers
                                 Dim Headercell = New DocumentFormat.OpenXml.Spreadsheet.Cell()
                                 Headercell.DataType = CellValues.String
+                                Headercell.StyleIndex = 13
                                 Dim HeaderCellValue = New CellValue()
                                 HeaderCellValue.Text = Headerkey
                                 Headercell.Append(HeaderCellValue)
@@ -354,6 +354,15 @@ Partial Public Class CustomExcelExport
                                 HeaderCellValue = Nothing
 
                             Next
+                            If IsHighlightNeeded = True And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightwithBackColor Is Nothing Then
+                                Dim Headerreasoncell = New DocumentFormat.OpenXml.Spreadsheet.Cell()
+                                Headerreasoncell.DataType = CellValues.String
+                                Headerreasoncell.StyleIndex = 13
+                                Dim HeaderReasonCellValue = New CellValue()
+                                HeaderReasonCellValue.Text = "Highlight Comments"
+                                Headerreasoncell.Append(HeaderReasonCellValue)
+                                ExcelReportwriter.WriteElement(Headerreasoncell)
+                            End If
 
                             ExcelReportwriter.WriteEndElement()
                             initrowelement = Nothing

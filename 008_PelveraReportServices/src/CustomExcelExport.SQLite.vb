@@ -272,7 +272,7 @@ Or IsListContaningselectedAccounts(dataReader.Item(header).ToString, AccounttoHi
                     myCell1 = Nothing : myCellvalue = Nothing
                 Next header
 
-                If IsMatchingItemfound Then
+                If IsMatchingItemfound AndAlso ItemstoHighlightwithBackColor Is Nothing Then
                     ' The comment cell goes after the last value cell, under the Highlight
                     ' Comments title.
                     MyComment = GetHighlightcomments(IsMatchingitemforComment, IsMatchingPermissionfound, IsMatchingAccountfound)
@@ -318,17 +318,27 @@ Or IsListContaningselectedAccounts(dataReader.Item(header).ToString, AccounttoHi
                             IsReportInitialized = True
                             Dim Rowheader As Row = New Row()
                             ExcelReportwriter.WriteStartElement(Rowheader)
-                            ' Titles on later sheets have no StyleIndex and no Highlight Comments
-                            ' column.
+                            ' Titles on later sheets are styled like the first sheet's, with the
+                            ' same Highlight Comments column.
                             For Each Header As String In Headers
                                 Dim Cellheader As Cell = New Cell()
                                 Cellheader.DataType = CellValues.String
+                                Cellheader.StyleIndex = 13
                                 Dim CellValueheader As CellValue = New CellValue()
                                 CellValueheader.Text = Header
                                 Cellheader.Append(CellValueheader)
                                 ExcelReportwriter.WriteElement(Cellheader)
                                 Cellheader = Nothing : CellValueheader = Nothing
                             Next
+                            If IsHighlightNeeded And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightwithBackColor Is Nothing Then
+                                Dim Cellcomment As Cell = New Cell()
+                                Cellcomment.DataType = CellValues.String
+                                Cellcomment.StyleIndex = 13
+                                Dim CellValuecomment As CellValue = New CellValue()
+                                CellValuecomment.Text = "Highlight Comments"
+                                Cellcomment.Append(CellValuecomment)
+                                ExcelReportwriter.WriteElement(Cellcomment)
+                            End If
                             ExcelReportwriter.WriteEndElement()
                             Rowheader = Nothing
                         End If
