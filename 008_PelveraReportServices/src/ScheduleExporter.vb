@@ -202,7 +202,7 @@ l0:
                 If sqlreader IsNot Nothing Then sqlreader.Close()
                 sqlconn.Close()
             End Try
-            Cursor.Current = Cursors.WaitCursor
+            Cursor.Current = Cursors.Default
 
         Catch ex As Exception
             WriteToLog(Err.Number.ToString, ex.Message, strFileName, "ScheduleReportExportSQL")
