@@ -545,6 +545,13 @@ Public Class CustomHTMLExport
                         End If
                         sb.Length = 0
                     Next
+                    If IsHighlightNeeded And ItemstoHighlightwithColor Is Nothing Then
+                        If flag Then
+                            .WriteLine("     <Td> <font color=red>" & GetHighlightcomments(IsItemstoHiglight, IsPermissionstoHighlight, IsAccounttoHighlight) & "</font></Td>")
+                        Else
+                            .WriteLine("     <Td> </Td>")
+                        End If
+                    End If
                     .WriteLine("    </Tr>")
                     count = count + 1
 
