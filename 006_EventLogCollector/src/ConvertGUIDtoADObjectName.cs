@@ -84,6 +84,11 @@ namespace EventLogCollector
         {
             return guid;
         }
+        finally
+        {
+            if (LDAPSearcher != null) LDAPSearcher.Dispose();
+            if (LDAPEntry != null) LDAPEntry.Dispose();
+        }
         }
         private DirectorySearcher InitializeLDAPSearchObject(DirectoryEntry LDAPBasePathEntry, System.DirectoryServices.SearchScope LDAPSearchScope, String[] LDAPProppertiesToLoad,
            string LDAPFilter)
@@ -236,6 +241,7 @@ namespace EventLogCollector
 
                 RootDSE.Dispose();
                 schema.Dispose();
+                config.Dispose();
                 #endregion               
             }
             catch (Exception ex)
