@@ -213,8 +213,7 @@ Public Class frmExporter
         End If
 
         dtmNowpresent = Now()
-        ' "hh" is the 12-hour clock, so 13:05:09 becomes "01-05-09" with no AM/PM marker.
-        strTimeStamp = dtmNowpresent.ToString("yyyy-MM-dd hh-mm-ss")
+        strTimeStamp = dtmNowpresent.ToString("yyyy-MM-dd HH-mm-ss")
 
         ' The schedule error log is ExportPath\TaskName\ADChangeTrackerErrorLog.Log, and this
         ' global is the path later log calls write to.
@@ -375,6 +374,7 @@ Public Class frmExporter
                 End If
 
                 strTableName = objTaskInfo.DomainName & "-" & "ADCT_GPOCH"
+                objDataTable = Nothing
                 If Database.HasData(Utilities.SQLDBName, strTableName) Then
                     strSQLQuery = "SELECT [Object Name], [Object Path], [Change Type], [Category], [Property Name], [Old Value], [New Value], [Change made by], [Change made on] FROM [" & strTableName.Replace("]", "]]") & "]"
                     If Database.OpenSQLConnection(Utilities.SQLDBName, objSqlConnection, "", strErrorDescription) Then
