@@ -2083,6 +2083,7 @@ L1:
 
                 objCtx = Nothing
             Finally
+                If obj IsNot Nothing Then obj.Dispose()
                 obj = Nothing
 
             End Try
