@@ -236,7 +236,7 @@ Public Class frmChangeReports
                 ElseIf pNode.ImageKey = "clock" Then
                     ' A clock node's text is its run timestamp; rows from that timestamp up to one
                     ' second later belong to the run.
-                    strReportDate = "WHERE [ReportGenerated Date] >=" & Quotes(pNode.Text) & " AND [ReportGenerated Date] < DATEADD(second,1," & Quotes(pNode.Text) & ")"
+                    strReportDate = "WHERE [ReportGenerated Date] >=" & Quotes(GetChangeTimeText(CDate(pNode.Text))) & " AND [ReportGenerated Date] < DATEADD(second,1," & Quotes(GetChangeTimeText(CDate(pNode.Text))) & ")"
                 End If
                 If Not tabReportTabs1.SelectedTab Is Nothing Then
                     Dim strTabSQL As String = ""
@@ -563,7 +563,7 @@ Public Class frmChangeReports
                 If pNode.ImageKey = "domain" Then
                     ' no Filter Required
                 ElseIf pNode.ImageKey = "clock" Then
-                    strReportDate = "WHERE A.[ReportGenerated Date] >=" & Quotes(pNode.Text) & " AND A.[ReportGenerated Date] < DATEADD(second,1," & Quotes(pNode.Text) & ")"
+                    strReportDate = "WHERE A.[ReportGenerated Date] >=" & Quotes(GetChangeTimeText(CDate(pNode.Text))) & " AND A.[ReportGenerated Date] < DATEADD(second,1," & Quotes(GetChangeTimeText(CDate(pNode.Text))) & ")"
                 End If
                 If Not tabReportTabs1.SelectedTab Is Nothing Then
                     Dim strTabSQL As String = ""

@@ -147,6 +147,7 @@ Public Class frmTaskManager
     ''' </summary>
     Private Sub CleanUpHistoryInstance(ByVal ReportGeneratedDate As String)
         Try
+            ReportGeneratedDate = frmChangeReports.GetChangeTimeText(CDate(ReportGeneratedDate))
             Dim Tablename As String = ""
             Dim strquery As String = ""
             Dim SQLconn As SqlConnection = Nothing

@@ -37,7 +37,7 @@ Friend Class ChangeReportsForm
                         ObjectPath = oRows.Cells(1).Value.ToString
                         ObjectClass = oRows.Cells(2).Value.ToString
                         PropertyDisplayName = oRows.Cells(4).Value.ToString
-                        ChangeTime = oRows.Cells(8).Value.ToString
+                        ChangeTime = frmChangeReports.GetChangeTimeText(oRows.Cells(8).Value)
                         GetMissingDetails(ObjectClass, ObjectPath, ChangeTime, PropertyDisplayName)
                     End If
                 Next
