@@ -220,9 +220,13 @@ Public Class MainWindowTests
 
         ' A snapshot, a change in the directory, and the snapshot that finds it.
         Dim user As New User(main, {Click(main, "CheckForChangesButton"), changeAlice, Click(main, "CheckForChangesButton")})
-        ' Check for changes now: Next to the delivery page, then Finish.
+        ' Check for changes now: Next to the delivery page, then Finish. The second time the export
+        ' path is left empty, as export is off.
+        Dim wizards As Integer = 0
         user.Plays("CheckForChangesWizardForm") = Sub(window)
                                                       Button(window, "NextButton").PerformClick()
+                                                      wizards += 1
+                                                      If wizards = 2 Then window.Controls.Find("txtExportPath", True)(0).Text = ""
                                                       Button(window, "FinishButton").PerformClick()
                                                   End Sub
         ' The snapshot runs from the progress dialog's own Activated, which closes the dialog when done:

@@ -48,6 +48,8 @@ Public Class CleanupWizardTests
     End Sub
 
     Private Sub RunWizard(ByVal optionName As String, ByVal deleteDatabase As Boolean)
+        ' As under a debugger on Windows: a window touched from the clean-up thread throws.
+        Control.CheckForIllegalCrossThreadCalls = True
         Dim wizard As Form = Activator.CreateInstance(GetType(Pelvera.ADChangeTracker.CleanupSettings).Assembly.GetType("Pelvera.ADChangeTracker.CleanupWizardForm"), True)
         wizard.Show()
         Application.DoEvents()

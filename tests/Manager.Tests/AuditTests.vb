@@ -106,6 +106,17 @@ Public Class AuditTests
     End Sub
 
     <Fact>
+    Public Sub CollectSavesNoHighestUsnWhenAScopeCannotBeSearched()
+        ' An OU of the scope is gone: the next run must not skip what this one could not search.
+        Dim usn As String = Product.ApplicationSettingsPath(Utilities.USN_SETTINGS_FILE_NAME)
+        File.Delete(usn)
+        Dim audit As New Audit() With {.DomainName = "gone.test", .HostName = Host, .UserName = User, .Password = Password,
+            .AuditingScope = {"OU=Sales," & BaseDN, "OU=Gone," & BaseDN}, .IncludeSubContainers = {True, True}, .IncludeGPOAuditing = False}
+        audit.Collect(Sub(title, detail) Return)
+        Assert.False(File.Exists(usn) AndAlso File.ReadAllText(usn).Contains("gone.test"))
+    End Sub
+
+    <Fact>
     Public Sub CollectWithEventLogsTellsWhoMadeTheChange()
         Dim oldDescription As String = Nothing, newDescription As String = Nothing, bobPath As String = Nothing
         Dim change As DataRow = CollectTwiceAroundADescriptionChange("events.test", True, oldDescription, newDescription, bobPath)

@@ -57,7 +57,22 @@ Public Class ReportServicesTests
             Dim sheets = wb.Workbook.Descendants(Of Sheet)().Select(Function(s) CType(wb.GetPartById(s.Id), WorksheetPart).Worksheet.Descendants(Of Row)().Select(Function(r) r.InnerText).ToList()).ToList()
             Assert.Equal({3, 3, 1}, sheets.Select(Function(s) s.Where(Function(r) r.StartsWith("row")).Count()).Take(3))
             Assert.All(sheets.Take(3), Sub(s) Assert.Contains("NameValue", s))
+            Assert.Empty(New DocumentFormat.OpenXml.Validation.OpenXmlValidator().Validate(doc))
+            Assert.All(wb.Workbook.Descendants(Of Sheet)().Take(3), Sub(s) Assert.NotNull(CType(wb.GetPartById(s.Id), WorksheetPart).Worksheet.GetFirstChild(Of Columns)()))
         End Using
+    End Sub
+
+    <Fact> Sub HtmlGridExportGoesOnPastACellWithNoValue()
+        Dim grid As New System.Windows.Forms.DataGridView With {.AllowUserToAddRows = False}
+        grid.Columns.Add("Name", "Name") : grid.Columns.Add("Value", "Value")
+        grid.Rows.Add("row1", Nothing) : grid.Rows.Add("row2", "v")
+        Dim fmt As Object = Nothing
+        Dim exporter As New ScheduleExporter("Product", "P", "1.0", dir, Path.Combine(dir, "err.log"), False, "Report", "now", "HTML", fmt, New Dictionary(Of String, String), 10, 2)
+        fmt.AppendDataFromGridView(grid)
+        exporter.EndCustomExportprocess(fmt)
+        Dim html = File.ReadAllText(Path.Combine(dir, "Report.HTML"))
+        Assert.Contains("row2", html)
+        Assert.Contains("</Html>", html)
     End Sub
 
     <Fact> Sub ViewerExportWritesCsvHtmlAndXlsx()
