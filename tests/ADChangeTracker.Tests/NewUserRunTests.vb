@@ -211,6 +211,9 @@ Public Class NewUserRunTests
 
     <Fact>
     Public Sub OpeningAHistoryInstanceShowsItsChangesWithNoErrorBox()
+        ' A day-first culture, whose dates the SQL server must not read in its own order.
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.DefaultThreadCurrentCulture
         DropDatabase()
         Run({}) ' the baseline
         MainWindowTests.ChangeDescription("bob", "Staff member " & Now.Ticks)
