@@ -142,7 +142,7 @@ Public Class frmDCSelection
                 optBindOption1.Checked = True
             End If
             ValidateRadioButtonOptionAndSetEnableProperty()
-            'Ticket 6576 - Disable the Connection options in edit mode.
+            ' Disable the Connection options in edit mode.
             EnableConnectionOptions(False)
         End If
     End Sub
@@ -272,7 +272,7 @@ Public Class frmDCSelection
                 DCListFound = False
             End If
 
-            'Ticket 14749 - DC list failed to populate when the selected domain has only one DC
+            ' Every DC found is listed, also a domain's only DC.
             For Each DCName As String In DCArray
                 cboDomainController.Items.Add(DCName)
             Next
@@ -611,7 +611,7 @@ Public Class frmDCSelection
             'GPO collection option
             m_DomainSelectionObject.IncludeGPOAuditing = IncludeGpoCheckBox.Checked
 
-            'Ticket 6576 - Already selected/added domain should not be selected/added again.
+            ' Already selected/added domain should not be selected/added again.
             If Not m_IsEditMode Then
                 Select Case m_ParentForm
                     Case SharedDefinitions.SettingsCategory.DomainSettings
@@ -629,7 +629,7 @@ Public Class frmDCSelection
                     ' Alert settings check the DC host name instead of the domain. Other
                     ' categories get no duplicate check.
                     Case SharedDefinitions.SettingsCategory.AlertSettings
-                        'Ticket 15351 DC duplication is not restricted in add domain screen.
+                        ' Here, unlike in the add domain screen, a DC already added is refused.
                         If m_AlreadyConnectedDCs IsNot Nothing AndAlso m_AlreadyConnectedDCs.Count() > 0 Then
                             Dim dcname As String = m_AlreadyConnectedDCs.FirstOrDefault(Function(HostName) String.Equals(HostName, m_DomainSelectionObject.DCName, StringComparison.InvariantCultureIgnoreCase))
                             If Not String.IsNullOrEmpty(dcname) Then

@@ -434,7 +434,7 @@ Public NotInheritable Class Product
                         strOldFolderLocation = diOldLocation.FullName
                         CopySettingsDirectory(diOldLocation, diNewLocation, isMoveSettings)
                     Else
-                        'Bug 3042 Problem with ADCT modifying the configuration file
+                        ' The new location gets its Settings folder, for the configuration file.
                         Directory.CreateDirectory(strAppDataPath + "\Settings")
                     End If
                 End If

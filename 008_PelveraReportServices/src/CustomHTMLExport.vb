@@ -266,7 +266,7 @@ Public Class CustomHTMLExport
                                 ' colour applies.
                                 If flag Then
                                     .WriteLine("     <Td> <font color=red>" & sb.ToString & "</font></Td>")
-                                ElseIf falgstrike Then '' for note and description BKI-13964
+                                ElseIf falgstrike Then '' for note and description
                                     If String.Equals(HeaderName, "Folder Path", StringComparison.InvariantCultureIgnoreCase) Or String.Equals(HeaderName, "Sub-Folders", StringComparison.InvariantCultureIgnoreCase) Then
                                         ' lastFol holds the previous row's Folder Path. A Folder
                                         ' Path or Sub-Folders cell equal to it, ignoring case, is
@@ -291,7 +291,7 @@ Public Class CustomHTMLExport
                                         .WriteLine("     <Td style=background-color:" & BackcolorHighlight & "> <font color=" & Highlightcolor & ">" & sb.ToString & "</font></Td>")
                                     End If
                                 Else
-                                    '' for note and description BKI-13964
+                                    '' for note and description
                                     If String.Equals(HeaderName, "Folder Path", StringComparison.InvariantCultureIgnoreCase) Or String.Equals(HeaderName, "Sub-Folders", StringComparison.InvariantCultureIgnoreCase) Then
                                         If String.Equals(lastFol, sb.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                                             .WriteLine("     <Td style=background-color:" & BackcolorHighlight & ">" & " </Td>")
@@ -505,7 +505,7 @@ Public Class CustomHTMLExport
                                 If sb.ToString = "" Then sb.Append("&nbsp;")
                                 If flag Then
                                     .WriteLine("     <Td> <font color=red>" & sb.ToString & "</font></Td>")
-                                ElseIf falgstrike Then '' for note and description BKI-13964
+                                ElseIf falgstrike Then '' for note and description
                                     If String.Equals(HeaderName, "Folder Path", StringComparison.InvariantCultureIgnoreCase) Or String.Equals(HeaderName, "Sub-Folders", StringComparison.InvariantCultureIgnoreCase) Then
                                         If String.Equals(lastFol, sb.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                                             .WriteLine("     <Td style=background-color:" & BackcolorHighlight & "> </font></Td>")
@@ -520,11 +520,11 @@ Public Class CustomHTMLExport
                                             End If
                                         End If
                                     Else
-                                        '' for note and description BKI-13964
+                                        '' for note and description
                                         .WriteLine("     <Td style=background-color:" & BackcolorHighlight & "> <font color=" & Highlightcolor & ">" & sb.ToString & "</font></Td>")
                                     End If
                                 Else
-                                    '' for note and description BKI-13964
+                                    '' for note and description
                                     If String.Equals(HeaderName, "Folder Path", StringComparison.InvariantCultureIgnoreCase) Or String.Equals(HeaderName, "Sub-Folders", StringComparison.InvariantCultureIgnoreCase) Then
                                         If String.Equals(lastFol, sb.ToString(), StringComparison.InvariantCultureIgnoreCase) Then
                                             .WriteLine("     <Td style=background-color:" & BackcolorHighlight & "> </Td>")
@@ -537,7 +537,7 @@ Public Class CustomHTMLExport
                                             End If
                                         End If
                                     Else
-                                        '' for note and description BKI-13964
+                                        '' for note and description
                                         .WriteLine("     <Td style=background-color:" & BackcolorHighlight & ">" & sb.ToString & "</Td>")
                                     End If
                                 End If
