@@ -145,7 +145,7 @@ Partial Public Class CustomExcelExport
                 Next
                 ' The extra "Highlight Comments" column is added only when highlighting uses the
                 ' item, permission or account lists, with neither color dictionary given. This is
-                ' the only case in which the comment cell at 299 can be written.
+                ' the only case in which the comment cell below can be written.
                 If IsHighlightNeeded = True And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightWithBackColor Is Nothing Then
                     Dim newcol As New DocumentFormat.OpenXml.Spreadsheet.Cell
                     newcol.DataType = DocumentFormat.OpenXml.Spreadsheet.CellValues.String
@@ -345,7 +345,7 @@ Partial Public Class CustomExcelExport
                 AddedRowIndex = AddedRowIndex + 1
 
                 ' The page is full, so the export moves on to the next worksheet part in Items.
-                ' The row just written is closed at 327, along with SheetData. The new sheet then
+                ' The row just written is closed below, along with SheetData. The new sheet then
                 ' gets its own header row.
                 If AddedRowIndex >= RowsPerPage Then
                     Dim rId As String = workbookPart.GetIdOfPart(worksheetPartItem)
