@@ -358,13 +358,11 @@ ErrorHandler:
                 End If
             End If
 
-            ' The reader is closed before its connection.
-            sqlDataReader.Close()
-            SQLConnection.Close()
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             WriteToLog(Err.Number.ToString(), ex.Message, ModuleName, "ExportReportsInteractivewithSQL")
         Finally
+            ' The reader is closed before its connection.
             If sqlDataReader IsNot Nothing Then sqlDataReader.Close()
             SQLConnection.Dispose()
         End Try
@@ -431,8 +429,6 @@ ErrorHandler:
 
                 End If
             End If
-            SQLiteReader.Close()
-            sqlDataconnection.Close()
         Catch ex As Exception
             WriteToLog(Err.Number.ToString(), ex.Message, ModuleName, "ExportReportsInteractivewithSQLite")
         Finally
@@ -513,8 +509,6 @@ ErrorHandler:
                 End If
 
             End If
-            AcessdataReader.Close()
-            accessDataconnection.Close()
         Catch ex As Exception
             WriteToLog(Err.Number.ToString(), ex.Message, ModuleName, "ExportReportsInteractivewithMDB")
         Finally
