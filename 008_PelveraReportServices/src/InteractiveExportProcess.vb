@@ -286,8 +286,8 @@ Public Class InteractiveExportProcess
                 dicReadername.Add(objcolumn.ColumnName.ToString())
             Next
 
-            ' The exporter gets the data only when the reader has
-            ' rows. For an empty result, the exporter started above is ended without data.
+            ' The exporter gets the data only when the reader has rows, and is ended either way,
+            ' so an empty result gives a report without data.
             If Not mdbReader Is Nothing Then
                 If mdbReader.HasRows Then
                     ' The reader is moved to the first row before being handed to the exporter.
@@ -295,29 +295,23 @@ Public Class InteractiveExportProcess
 
                     If objExportSettingsInfo.ExportFormat = "HTML" Then
                         objHTMLExportTemp.AppendDatareaderforMDB(mdbReader, dicReadername, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccountstoHighlight, Nothing)
-                        objHTMLExportTemp.EndReportProcessing("")
                     ElseIf objExportSettingsInfo.ExportFormat = "CSV" Then
                         objCSVExportTemp.AppendDatareaderforMDB(mdbReader, dicReadername, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccountstoHighlight, Nothing)
-                        objCSVExportTemp.EndReportProcessing("")
                     ElseIf objExportSettingsInfo.ExportFormat = "XLS" Or objExportSettingsInfo.ExportFormat = "XLSX" Then
                         objExcelExportTemp.AppendDatareaderforMDB(mdbReader, dicReadername, IsHighlightNeeded, ItemstoHighlightwithColor, Columnkey, ItemstoHiglight, PermissionstoHighlight, AccountstoHighlight, Nothing)
-                        objExcelExportTemp.EndReportProcessing("")
                     End If
-                Else
-                    If objExportSettingsInfo.ExportFormat = "HTML" Then
-                        objHTMLExportTemp.EndReportProcessing("")
-                    ElseIf objExportSettingsInfo.ExportFormat = "CSV" Then
-                        objCSVExportTemp.EndReportProcessing("")
-                    ElseIf objExportSettingsInfo.ExportFormat = "XLS" Or objExportSettingsInfo.ExportFormat = "XLSX" Then
-                        objExcelExportTemp.EndReportProcessing("")
-                    End If
+                End If
+                If objExportSettingsInfo.ExportFormat = "HTML" Then
+                    objHTMLExportTemp.EndReportProcessing("")
+                ElseIf objExportSettingsInfo.ExportFormat = "CSV" Then
+                    objCSVExportTemp.EndReportProcessing("")
+                ElseIf objExportSettingsInfo.ExportFormat = "XLS" Or objExportSettingsInfo.ExportFormat = "XLSX" Then
+                    objExcelExportTemp.EndReportProcessing("")
                 End If
 
             End If
-            mdbReader.Close()
             adapter.Dispose()
             tabledata = Nothing
-            objMDBconnection.Close()
             Finally
                 If mdbReader IsNot Nothing Then mdbReader.Close()
                 objMDBconnection.Close()
@@ -482,14 +476,12 @@ Public Class InteractiveExportProcess
                     objExcelExportTemp.EndReportProcessing("")
                 End If
             End If
-            ' The reader holds the connection until it is closed, so it is closed before the
-            ' connection.
-            sqlReader.Close()
             adapter.Dispose()
             tabledata.Dispose()
 
-            sqlconnection.Close()
             Finally
+                ' The reader holds the connection until it is closed, so it is closed before the
+                ' connection.
                 If sqlReader IsNot Nothing Then sqlReader.Close()
                 sqlconnection.Dispose()
             End Try
