@@ -130,34 +130,9 @@ Partial Public Class CustomExcelExport
 
                 'Scenario - New Report is opened to generate. So Append Column Information before appending Row Data
 
-                Dim newrowColums As New DocumentFormat.OpenXml.Spreadsheet.Row
-                ExcelReportwriter.WriteStartElement(newrowColums)
-
-                For Each column As String In Headers
-                    Dim newcol As New DocumentFormat.OpenXml.Spreadsheet.Cell
-                    newcol.DataType = DocumentFormat.OpenXml.Spreadsheet.CellValues.String
-                    newcol.StyleIndex = 13
-                    Dim newcolval As New DocumentFormat.OpenXml.Spreadsheet.CellValue
-                    newcolval.Text = column
-                    newcol.Append(newcolval)
-                    ExcelReportwriter.WriteElement(newcol)
-                    newcol = Nothing : newcolval = Nothing
-                Next
                 ' The extra "Highlight Comments" column is added only when highlighting uses the
-                ' item, permission or account lists, with neither color dictionary given. This is
-                ' the only case in which the comment cell below can be written.
-                If IsHighlightNeeded = True And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightWithBackColor Is Nothing Then
-                    Dim newcol As New DocumentFormat.OpenXml.Spreadsheet.Cell
-                    newcol.DataType = DocumentFormat.OpenXml.Spreadsheet.CellValues.String
-                    Dim newcolval As New DocumentFormat.OpenXml.Spreadsheet.CellValue
-                    newcol.StyleIndex = 13
-                    newcolval.Text = "Highlight Comments"
-                    newcol.Append(newcolval)
-                    ExcelReportwriter.WriteElement(newcol)
-                End If
-                newrowColums = Nothing
-
-                ExcelReportwriter.WriteEndElement()
+                ' item, permission or account lists, with neither color dictionary given.
+                WriteHeadingRow(Headers, IsHighlightNeeded AndAlso ItemstoHighlightwithColor Is Nothing AndAlso ItemstoHighlightWithBackColor Is Nothing)
             End If
             '#End Region
 
@@ -375,32 +350,7 @@ Partial Public Class CustomExcelExport
 
                             'Scenario - New Report is opened to generate. So Append Column Information before appending Row Data
 
-                            Dim newrowColums As New DocumentFormat.OpenXml.Spreadsheet.Row
-                            ExcelReportwriter.WriteStartElement(newrowColums)
-
-
-                            For Each column As String In Headers
-                                Dim newcol As New DocumentFormat.OpenXml.Spreadsheet.Cell
-                                newcol.DataType = DocumentFormat.OpenXml.Spreadsheet.CellValues.String
-                                newcol.StyleIndex = 13
-                                Dim newcolval As New DocumentFormat.OpenXml.Spreadsheet.CellValue
-                                newcolval.Text = column
-                                newcol.Append(newcolval)
-                                ExcelReportwriter.WriteElement(newcol)
-                                newcol = Nothing : newcolval = Nothing
-
-                            Next
-                            If IsHighlightNeeded = True And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightWithBackColor Is Nothing Then
-                                Dim newcol As New DocumentFormat.OpenXml.Spreadsheet.Cell
-                                newcol.DataType = DocumentFormat.OpenXml.Spreadsheet.CellValues.String
-                                Dim newcolval As New DocumentFormat.OpenXml.Spreadsheet.CellValue
-                                newcol.StyleIndex = 13
-                                newcolval.Text = "Highlight Comments"
-                                newcol.Append(newcolval)
-                                ExcelReportwriter.WriteElement(newcol)
-                            End If
-                            newrowColums = Nothing
-                            ExcelReportwriter.WriteEndElement()
+                            WriteHeadingRow(Headers, IsHighlightNeeded AndAlso ItemstoHighlightwithColor Is Nothing AndAlso ItemstoHighlightWithBackColor Is Nothing)
                         End If
                         '#End Region
 

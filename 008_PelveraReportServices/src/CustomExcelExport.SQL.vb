@@ -101,36 +101,9 @@ Partial Public Class CustomExcelExport
             ' heading row.
             If IsReportInitialized = False Then
                 IsReportInitialized = True
-
-                Dim rowelement = New DocumentFormat.OpenXml.Spreadsheet.Row()
-                ExcelReportwriter.WriteStartElement(rowelement)
-
-
-                For Each Headerkey In Headers
-                    Dim Headercell = New DocumentFormat.OpenXml.Spreadsheet.Cell()
-                    Headercell.DataType = CellValues.String
-                    Headercell.StyleIndex = 13
-                    Dim HeaderCellValue = New CellValue()
-                    HeaderCellValue.Text = Headerkey
-                    Headercell.Append(HeaderCellValue)
-                    ExcelReportwriter.WriteElement(Headercell)
-                    Headercell = Nothing
-                    HeaderCellValue = Nothing
-                Next
                 ' The extra heading is added only for the case where a comment cell can follow the
                 ' data columns, which is highlighting without any colour dictionary.
-                If IsHighlightNeeded = True And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightwithBackColor Is Nothing Then
-                    Dim Headerreasoncell = New DocumentFormat.OpenXml.Spreadsheet.Cell()
-                    Headerreasoncell.DataType = CellValues.String
-                    Headerreasoncell.StyleIndex = 13
-                    Dim HeaderReasonCellValue = New CellValue()
-                    HeaderReasonCellValue.Text = "Highlight Comments"
-                    Headerreasoncell.Append(HeaderReasonCellValue)
-                    ExcelReportwriter.WriteElement(Headerreasoncell)
-                End If
-
-                rowelement = Nothing
-                ExcelReportwriter.WriteEndElement()
+                WriteHeadingRow(Headers, IsHighlightNeeded AndAlso ItemstoHighlightwithColor Is Nothing AndAlso ItemstoHighlightwithBackColor Is Nothing)
             End If
 
             If IsHighlightNeeded = True And Not IsNothing(ItemstoHighlightwithColor) Then
@@ -336,37 +309,8 @@ Partial Public Class CustomExcelExport
 
                         If IsReportInitialized = False Then
                             IsReportInitialized = True
-                            Dim initrowelement = New DocumentFormat.OpenXml.Spreadsheet.Row()
-                            ExcelReportwriter.WriteStartElement(initrowelement)
-
-
-                            ' Headings on continuation sheets are styled like the first sheet's,
-                            ' with the same "Highlight Comments" column.
-                            For Each Headerkey In Headers
-                                Dim Headercell = New DocumentFormat.OpenXml.Spreadsheet.Cell()
-                                Headercell.DataType = CellValues.String
-                                Headercell.StyleIndex = 13
-                                Dim HeaderCellValue = New CellValue()
-                                HeaderCellValue.Text = Headerkey
-                                Headercell.Append(HeaderCellValue)
-                                ExcelReportwriter.WriteElement(Headercell)
-                                Headercell = Nothing
-                                HeaderCellValue = Nothing
-
-                            Next
-                            If IsHighlightNeeded = True And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightwithBackColor Is Nothing Then
-                                Dim Headerreasoncell = New DocumentFormat.OpenXml.Spreadsheet.Cell()
-                                Headerreasoncell.DataType = CellValues.String
-                                Headerreasoncell.StyleIndex = 13
-                                Dim HeaderReasonCellValue = New CellValue()
-                                HeaderReasonCellValue.Text = "Highlight Comments"
-                                Headerreasoncell.Append(HeaderReasonCellValue)
-                                ExcelReportwriter.WriteElement(Headerreasoncell)
-                            End If
-
-                            ExcelReportwriter.WriteEndElement()
-                            initrowelement = Nothing
-
+                            ' Headings on continuation sheets are the first sheet's.
+                            WriteHeadingRow(Headers, IsHighlightNeeded AndAlso ItemstoHighlightwithColor Is Nothing AndAlso ItemstoHighlightwithBackColor Is Nothing)
                         End If
                         ' An empty row is opened here so that the WriteEndElement after this
                         ' block, which normally closes the data row, has a matching element on the

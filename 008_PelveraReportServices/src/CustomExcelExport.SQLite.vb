@@ -98,30 +98,8 @@ Partial Public Class CustomExcelExport
             End If
             If Not IsReportInitialized Then
                 IsReportInitialized = True
-                Dim Rowheader As Row = New Row()
-                ExcelReportwriter.WriteStartElement(Rowheader)
-                For Each Header As String In Headers
-                    Dim Cellheader As Cell = New Cell()
-                    Cellheader.DataType = CellValues.String
-                    Cellheader.StyleIndex = 13
-                    Dim CellValueheader As CellValue = New CellValue()
-                    CellValueheader.Text = Header
-                    Cellheader.Append(CellValueheader)
-                    ExcelReportwriter.WriteElement(Cellheader)
-                    Cellheader = Nothing : CellValueheader = Nothing
-                Next
                 'Append Highlight comments
-                If IsHighlightNeeded And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightwithBackColor Is Nothing Then
-                    Dim Cellcomment As Cell = New Cell()
-                    Cellcomment.DataType = CellValues.String
-                    Cellcomment.StyleIndex = 13
-                    Dim CellValuecomment As CellValue = New CellValue()
-                    CellValuecomment.Text = "Highlight Comments"
-                    Cellcomment.Append(CellValuecomment)
-                    ExcelReportwriter.WriteElement(Cellcomment)
-                End If
-                Rowheader = Nothing
-                ExcelReportwriter.WriteEndElement()
+                WriteHeadingRow(Headers, IsHighlightNeeded AndAlso ItemstoHighlightwithColor Is Nothing AndAlso ItemstoHighlightwithBackColor Is Nothing)
             End If
             'Check Whether item is to Highlight
             'If yes Change cell color of Specified Column
@@ -316,31 +294,8 @@ Or IsListContaningselectedAccounts(dataReader.Item(header).ToString, AccounttoHi
 
                         If Not IsReportInitialized Then
                             IsReportInitialized = True
-                            Dim Rowheader As Row = New Row()
-                            ExcelReportwriter.WriteStartElement(Rowheader)
-                            ' Titles on later sheets are styled like the first sheet's, with the
-                            ' same Highlight Comments column.
-                            For Each Header As String In Headers
-                                Dim Cellheader As Cell = New Cell()
-                                Cellheader.DataType = CellValues.String
-                                Cellheader.StyleIndex = 13
-                                Dim CellValueheader As CellValue = New CellValue()
-                                CellValueheader.Text = Header
-                                Cellheader.Append(CellValueheader)
-                                ExcelReportwriter.WriteElement(Cellheader)
-                                Cellheader = Nothing : CellValueheader = Nothing
-                            Next
-                            If IsHighlightNeeded And ItemstoHighlightwithColor Is Nothing And ItemstoHighlightwithBackColor Is Nothing Then
-                                Dim Cellcomment As Cell = New Cell()
-                                Cellcomment.DataType = CellValues.String
-                                Cellcomment.StyleIndex = 13
-                                Dim CellValuecomment As CellValue = New CellValue()
-                                CellValuecomment.Text = "Highlight Comments"
-                                Cellcomment.Append(CellValuecomment)
-                                ExcelReportwriter.WriteElement(Cellcomment)
-                            End If
-                            ExcelReportwriter.WriteEndElement()
-                            Rowheader = Nothing
+                            ' Titles on later sheets are the first sheet's.
+                            WriteHeadingRow(Headers, IsHighlightNeeded AndAlso ItemstoHighlightwithColor Is Nothing AndAlso ItemstoHighlightwithBackColor Is Nothing)
                         End If
                         ' This opens an empty row so that the WriteEndElement after the paging
                         ' block still has a matching start element.

@@ -206,6 +206,22 @@ Partial Public Class CustomExcelExport
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Writes a sheet's heading row: each header in style 13, then "Highlight Comments" when
+    ''' withComments is set, the only case in which a data row can end with a comment cell.
+    ''' </summary>
+    Private Sub WriteHeadingRow(ByVal Headers As List(Of String), ByVal withComments As Boolean)
+        Dim headings As New List(Of String)(Headers)
+        If withComments Then headings.Add("Highlight Comments")
+        ExcelReportwriter.WriteStartElement(New Row())
+        For Each header As String In headings
+            Dim headingCell As New Cell With {.DataType = CellValues.String, .StyleIndex = 13}
+            headingCell.Append(New CellValue(header))
+            ExcelReportwriter.WriteElement(headingCell)
+        Next
+        ExcelReportwriter.WriteEndElement()
+    End Sub
+
     Private Property ExcelReportwriter As OpenXmlWriter
 
     Private Property Items As List(Of WorksheetPart)
