@@ -235,8 +235,9 @@ Public Class frmChangeReports
                     ' no Filter Required
                 ElseIf pNode.ImageKey = "clock" Then
                     ' A clock node's text is its run timestamp; rows from that timestamp up to one
-                    ' second later belong to the run.
-                    strReportDate = "WHERE [ReportGenerated Date] >=" & Quotes(GetChangeTimeText(CDate(pNode.Text))) & " AND [ReportGenerated Date] < DATEADD(second,1," & Quotes(GetChangeTimeText(CDate(pNode.Text))) & ")"
+                    ' second later belong to the run. The shown text goes to SQL culture-neutrally.
+                    Dim strRunTime As String = Quotes(CDate(pNode.Text).ToString("s"))
+                    strReportDate = "WHERE [ReportGenerated Date] >=" & strRunTime & " AND [ReportGenerated Date] < DATEADD(second,1," & strRunTime & ")"
                 End If
                 If Not tabReportTabs1.SelectedTab Is Nothing Then
                     Dim strTabSQL As String = ""
@@ -502,7 +503,7 @@ Public Class frmChangeReports
         ' A date value is written in a culture-neutral form, to the second, so SQL Server reads
         ' it the same way under any date settings.
         If TypeOf pValue Is DateTime Then
-            Return CType(pValue, DateTime).ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
+            Return CType(pValue, DateTime).ToString("s")
         End If
         Return pValue.ToString
     End Function
@@ -563,7 +564,8 @@ Public Class frmChangeReports
                 If pNode.ImageKey = "domain" Then
                     ' no Filter Required
                 ElseIf pNode.ImageKey = "clock" Then
-                    strReportDate = "WHERE A.[ReportGenerated Date] >=" & Quotes(GetChangeTimeText(CDate(pNode.Text))) & " AND A.[ReportGenerated Date] < DATEADD(second,1," & Quotes(GetChangeTimeText(CDate(pNode.Text))) & ")"
+                    Dim strRunTime As String = Quotes(CDate(pNode.Text).ToString("s"))
+                    strReportDate = "WHERE A.[ReportGenerated Date] >=" & strRunTime & " AND A.[ReportGenerated Date] < DATEADD(second,1," & strRunTime & ")"
                 End If
                 If Not tabReportTabs1.SelectedTab Is Nothing Then
                     Dim strTabSQL As String = ""

@@ -147,7 +147,7 @@ Public Class frmTaskManager
     ''' </summary>
     Private Sub CleanUpHistoryInstance(ByVal ReportGeneratedDate As String)
         Try
-            ReportGeneratedDate = frmChangeReports.GetChangeTimeText(CDate(ReportGeneratedDate))
+            ReportGeneratedDate = CDate(ReportGeneratedDate).ToString("s")
             Dim Tablename As String = ""
             Dim strquery As String = ""
             Dim SQLconn As SqlConnection = Nothing

@@ -1586,7 +1586,7 @@ L1:
                                         If iFromWhere = 1 Then
                                             If IsADChangeReport = True Then
                                                 ChildTreeNode.Nodes.Add(objdr("Report Generated Date").ToString, objdr("Report Generated Date").ToString, "clock", "clock")
-                                            ElseIf ISAnyChangeDataForthisTimeStamp(DomainKeyValue.Value, frmChangeReports.GetChangeTimeText(objdr("Report Generated Date")), IsADChangeReport) = True Then
+                                            ElseIf ISAnyChangeDataForthisTimeStamp(DomainKeyValue.Value, CDate(objdr("Report Generated Date")).ToString("s"), IsADChangeReport) = True Then
                                                 ChildTreeNode.Nodes.Add(objdr("Report Generated Date").ToString, objdr("Report Generated Date").ToString, "clock", "clock")
                                             End If
                                         Else

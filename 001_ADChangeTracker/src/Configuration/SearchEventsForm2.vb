@@ -118,7 +118,7 @@ Class SearchEventsForm2
                 If .selectEntireDB Then
                     strEventID.Append("WHERE [Host Name]=" + Utilities.Quotes(strHostname) + " AND [Domain Name]=" + Utilities.Quotes(strDomainName))
                 Else
-                    strEventID.Append("WHERE ([ReportGenerated Date] >=" + Utilities.Quotes(.StartDate.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)) + " AND [ReportGenerated Date] < DATEADD(second,1," + Utilities.Quotes(.ToDate.AddDays(1).ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)) + ")) AND [Host Name]=" + Utilities.Quotes(strHostname) + " AND [Domain Name]=" + Utilities.Quotes(strDomainName))
+                    strEventID.Append("WHERE ([ReportGenerated Date] >=" + Utilities.Quotes(.StartDate.ToString("s")) + " AND [ReportGenerated Date] < DATEADD(second,1," + Utilities.Quotes(.ToDate.AddDays(1).ToString("s")) + ")) AND [Host Name]=" + Utilities.Quotes(strHostname) + " AND [Domain Name]=" + Utilities.Quotes(strDomainName))
                 End If
                 strResult = strEventID.ToString
 

@@ -973,7 +973,7 @@ Public Class Audit
                 End If
 
                 strQuery = "INSERT INTO [" & strTableName & "] " & _
-                "VALUES(" & Utilities.Quotes(_DomainName) & "," & Utilities.Quotes(_HostName) & "," & Quotes(GeneratedDate.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)) & ")"
+                "VALUES(" & Utilities.Quotes(_DomainName) & "," & Utilities.Quotes(_HostName) & "," & Quotes(GeneratedDate.ToString("s")) & ")"
 
                 If (Not Pelvera.ADChangeTracker.Common.Database.ExecuteQuery(strQuery, _sqlConnection, "UpdateHistoryTable")) Then
                     WriteToLog(MODULE_NAME, "UpdateHistoryTable", "Error occured while executing query: " & strQuery)
