@@ -238,6 +238,8 @@ Namespace Pelvera.ADChangeTracker.Collector
                 End If
                 Err.Clear()
                 objResults = objSearcher.FindAll()
+                ' FindAll may defer the search until the results are read, so Count runs it here and
+                ' a failed search shows in Err before the results are used.
                 Dim resultCount As Integer = objResults.Count
                 If Err.Number <> 0 Then m_CollectionFailed = True
                 If (objResults IsNot Nothing AndAlso objResults.Count > 0) Then
