@@ -32,9 +32,8 @@ namespace EventLogCollector
             string strClassName = "EventLogCollector";
             string strMethodName = "BindEvents_DB";
             StringBuilder sb = new StringBuilder();
-            string strCompleteConnectionString = "";
             DBEntities dBEntities1 = default(DBEntities);
-            SqlConnection sqlCon = new SqlConnection(strCompleteConnectionString);
+            SqlConnection sqlCon = await _objDbOperaitons.OpenSqlConnection(name);
             try
             {
                 if (null != sqlCon)

@@ -89,7 +89,7 @@ namespace EventLogCollector
         /// <returns></returns>
         public async Task<bool> RetrieveADObjectsAsync(TaskInfo info)
         {
-            SqlConnection sqlCon = new SqlConnection();
+            SqlConnection sqlCon = await dbOperations.OpenSqlConnection(databaseName);
             bool insertionStatus = false;
             DataTable dtEvents = new DataTable();
             List<string> eventList = new List<string>();
@@ -116,8 +116,8 @@ namespace EventLogCollector
                 reportDescription = await GetReportDescription(reportId);
 
 
-                // The connection is created unconditionally above, so this check always passes.
-                // The state check keeps an already open connection from being opened twice.
+                // OpenSqlConnection always returns a connection, so this check always passes. A
+                // connection it could not open is opened again here, and that failure is logged.
                 if (sqlCon != null)
                 {
                     if (sqlCon.State != ConnectionState.Open)
@@ -166,6 +166,7 @@ namespace EventLogCollector
                 #endregion
             }
 
+            sqlCon.Close();
             // Task.FromResult is already complete, so this await returns at once, without a thread
             // switch.
             return await Task.FromResult(insertionStatus);

@@ -173,5 +173,28 @@ namespace EventLogCollector.Tests
                 }
             });
         }
+
+        [Fact]
+        public async Task BindEventsDbStoresABatchInATableOfItsColumns()
+        {
+            await WithDatabase(async database =>
+            {
+                DBCredentials.SQLServerName = Server;
+                DBCredentials.AuthenticationMode = SQLServerAuthenticationModeEnum.SQLServerAuthenticationModeSQL;
+                DBCredentials.UserName = "sa";
+                DBCredentials.PassWord = "Security#1";
+                var batch = new DataTable();
+                batch.Columns.Add("Event Record ID", typeof(int));
+                batch.Columns.Add("Description");
+                batch.Rows.Add(42, "Logon");
+                Assert.True(await new BindEventsDb().BindEvents_DBAsync(batch, database, "Batch"));
+                using (var con = new SqlConnection(Login + database))
+                {
+                    con.Open();
+                    Assert.Equal("Logon", new SqlCommand("SELECT [Description] FROM [Batch] WHERE [Event Record ID] = 42", con).ExecuteScalar());
+                }
+                Assert.True(await new ProcessAdEvents(database, ProcessAdEvents.USER_LOGON_LOGOFF_REPORTS).RetrieveADObjectsAsync(new TaskInfo()));
+            });
+        }
     }
 }
