@@ -40,7 +40,6 @@ Friend Class ConfigurationWizardForm
 
         ' If Navigate returns False, the wizard stays on its current view.
         If _navigator.Navigate("finish") Then
-            Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Cursor = Cursors.WaitCursor
             Me.Refresh()
 
@@ -50,10 +49,12 @@ Friend Class ConfigurationWizardForm
             objProcessStatus = New Pelvera.Windows.Application.UI.ProcessStatusUpdater(False)
             objProcessStatus.StartProcess(Me, "Save Config", Nothing)
             objProcessStatus = Nothing
+            Me.Cursor = Cursors.Default
+            Me.Refresh()
 
+            ' Only a saved configuration closes the wizard as OK; otherwise it stays open.
             If SavedConfigSettings Then
-                Me.Cursor = Cursors.Default
-                Me.Refresh()
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
                 Me.Close()
             End If
         End If
