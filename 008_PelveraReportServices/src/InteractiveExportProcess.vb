@@ -424,15 +424,13 @@ Public Class InteractiveExportProcess
             Dim dicReadername As New List(Of String)
 
 
-            ' The server name, credentials and authentication mode come from CurrentAuthMode,
-            ' strSQLServerName, strSQLServerUserName and strSQLServerUserPassword. Of the
-            ' connection arguments passed to this method, only DatabaseName reaches the connection
-            ' string.
-            If CurrentAuthMode = AuthenticationMode.SQLAuthentication Then '// If SQL Authentication
-                strFileName = "Data Source=" & strSQLServerName & ";Initial Catalog=" & DatabaseName & ";User ID=" & strSQLServerUserName & ";Password=" & strSQLServerUserPassword
+            ' The server name, credentials and authentication mode are the ones passed to this
+            ' method.
+            If AuthenticationMode = Pelvera.ReportServices.AuthenticationMode.SQLAuthentication Then '// If SQL Authentication
+                strFileName = "Data Source=" & SqlServername & ";Initial Catalog=" & DatabaseName & ";User ID=" & UserName & ";Password=" & Password
             Else  '// If Windows Authentication
                 ' SSPI connects with the Windows identity of the running process.
-                strFileName = "Data Source=" & strSQLServerName & ";Initial Catalog=" & DatabaseName & ";Integrated Security=SSPI"
+                strFileName = "Data Source=" & SqlServername & ";Initial Catalog=" & DatabaseName & ";Integrated Security=SSPI"
             End If
 
             ' This replaces the connection created above, which is never opened.
