@@ -75,7 +75,9 @@ Partial Public Class CustomExcelExport
                 Dim ExcelReportwriter As OpenXmlWriter = OpenXmlWriter.Create(worksheetPartItem)
                 ExcelReportwriter.WriteStartElement(New Worksheet())
                 ExcelReportwriter.WriteStartElement(New SheetData())
-                Using CSVData As StreamReader = New StreamReader(InputFileName)
+                ' The lines come from the report's CSV export, named as the workbook with a CSV
+                ' extension.
+                Using CSVData As StreamReader = New StreamReader(Path.ChangeExtension(InputFileName, "CSV"))
                     While Not CSVData.EndOfStream
                         Dim CSVline As String()
                         ' we need the array to create cells...so instead of String.Join(),  we are using Select Function. 

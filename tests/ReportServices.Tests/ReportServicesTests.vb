@@ -62,6 +62,22 @@ Public Class ReportServicesTests
         End Using
     End Sub
 
+    <Fact> Sub CsvExportBesideTheWorkbookBecomesItsRows()
+        Dim fmt As New CustomExcelExport With {.InputFileName = Path.Combine(dir, "Report.XLSX")}
+        fmt.CreateSpreadsheetWorkbook(fmt.InputFileName)
+        File.WriteAllText(Path.Combine(dir, "Report.CSV"), "a,,b" & vbLf & "c,d" & vbLf)
+        fmt.ExportContentsToExcelUsingCSV()
+        Using doc = SpreadsheetDocument.Open(fmt.InputFileName, False)
+            Assert.Equal({"a||b", "c|d"}, doc.WorkbookPart.WorksheetParts.First().Worksheet.Descendants(Of Row)().Select(Function(r) String.Join("|", r.Elements(Of Cell)().Select(Function(c) c.InnerText))))
+        End Using
+    End Sub
+
+    <Fact> Sub InteractiveSqlExportReadsTheServerItIsGiven()
+        Dim export As New InteractiveExportProcess With {.objExportSettingsInfo = New ExportSettingsInfo With {.ExportFormat = "CSV", .ReportName = "Report", .ApplicationDirectoryPath = dir, .ReportHeadervalues = New Dictionary(Of String, String)}}
+        export.ExportInteractiveSQL("SELECT 'row1' AS Name, 'v' AS Value", "master", If(Environment.GetEnvironmentVariable("SECURITY_SQL_SERVER"), "127.0.0.1,14330"), AuthenticationMode.SQLAuthentication, "sa", "Security#1")
+        Assert.Equal({"row1", "v"}, CsvRows(Path.Combine(dir, "Report.CSV")).Single())
+    End Sub
+
     <Fact> Sub HtmlGridExportGoesOnPastACellWithNoValue()
         Dim grid As New System.Windows.Forms.DataGridView With {.AllowUserToAddRows = False}
         grid.Columns.Add("Name", "Name") : grid.Columns.Add("Value", "Value")
