@@ -611,7 +611,23 @@ Public Class frmDCSelection
             'GPO collection option
             m_DomainSelectionObject.IncludeGPOAuditing = IncludeGpoCheckBox.Checked
 
-            ' Already selected/added domain should not be selected/added again.
+            Dim oProgress As ProgressClass
+
+            oProgress = New ProgressClass()
+            Dim strInfoMsg = ""
+            ' The result is read from IsDomainSelectionValid. If validation fails and the message
+            ' is empty, the dialog stays open without showing any message.
+            oProgress.ValidateDomain(Me, m_DomainSelectionObject, strInfoMsg)
+            oProgress = Nothing
+            If Not m_DomainSelectionObject.IsDomainSelectionValid Then
+                If Not String.IsNullOrEmpty(strInfoMsg) Then
+                    MessageBox.Show(strInfoMsg, "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                End If
+                Return False
+            End If
+
+            ' Already selected/added domain should not be selected/added again. The check comes
+            ' after the validation, which reads the domain name from the DC for both options.
             If Not m_IsEditMode Then
                 Select Case m_ParentForm
                     Case SharedDefinitions.SettingsCategory.DomainSettings
@@ -639,20 +655,6 @@ Public Class frmDCSelection
                         End If
                 End Select
 
-            End If
-            Dim oProgress As ProgressClass
-
-            oProgress = New ProgressClass()
-            Dim strInfoMsg = ""
-            ' The result is read from IsDomainSelectionValid. If validation fails and the message
-            ' is empty, the dialog stays open without showing any message.
-            oProgress.ValidateDomain(Me, m_DomainSelectionObject, strInfoMsg)
-            oProgress = Nothing
-            If Not m_DomainSelectionObject.IsDomainSelectionValid Then
-                If Not String.IsNullOrEmpty(strInfoMsg) Then
-                    MessageBox.Show(strInfoMsg, "ADChangeTracker", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                End If
-                Return False
             End If
 
             ' blnFlag is always False at this point, so credential conflicts are checked on every

@@ -122,15 +122,7 @@ Public Class NewUserRunTests
         Dim wizard As New List(Of Func(Of Boolean)) From {
             Function() Window("ConfigurationWizardForm") IsNot Nothing AndAlso Click(Part(Window("ConfigurationWizardForm"), "NextButton")),
             Function() Page("DomainSettingsView") IsNot Nothing AndAlso Click(Part(Page("DomainSettingsView"), "AddNewServerButton")),
-            Function()
-                Dim dialog As Form = Window("frmDCSelection")
-                If dialog Is Nothing Then Return False
-                Part(dialog, "txtSpecifiedDCName").Text = Host
-                Part(dialog, "chkConnectAs").Checked = True
-                Part(dialog, "txtUserName").Text = MainWindowTests.Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
-                Part(dialog, "txtPassword").Text = Password
-                Return True
-            End Function}
+            AddressOf SpecifyTheDC}
         wizard.AddRange(inDomainDialog)
         wizard.AddRange({
             Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "cmdOK")),
@@ -151,6 +143,17 @@ Public Class NewUserRunTests
         Assert.Empty(user.Errors)
         Assert.DoesNotContain(user.Seen, Function(s) s.StartsWith("timed out"))
         Return user
+    End Function
+
+    ''' <summary>Fills the open domain dialog with the DC and its administrator.</summary>
+    Private Shared Function SpecifyTheDC() As Boolean
+        Dim dialog As Form = Window("frmDCSelection")
+        If dialog Is Nothing Then Return False
+        Part(dialog, "txtSpecifiedDCName").Text = Host
+        Part(dialog, "chkConnectAs").Checked = True
+        Part(dialog, "txtUserName").Text = MainWindowTests.Setting("SECURITY_AD_USER", "EXAMPLE\Administrator")
+        Part(dialog, "txtPassword").Text = Password
+        Return True
     End Function
 
     ''' <summary>Drops the product's database, so that a run starts with no history, as a new user's.</summary>
@@ -282,6 +285,29 @@ Public Class NewUserRunTests
             Function() settings() IsNot Nothing AndAlso Part(settings(), "EditServerButton").Enabled AndAlso Click(Part(settings(), "EditServerButton")),
             Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "cmdOK")),
             Function() settings() IsNot Nothing AndAlso Click(Part(settings(), "OkButton")))
+    End Sub
+
+    <Fact>
+    Public Sub AddingAConnectedDomainAgainIsRefused()
+        Dim settings As Func(Of Form) = Function() Window("ConfigurationSettingsForm")
+        Dim refused As String = Nothing
+        Run({},
+            Function() Main() IsNot Nothing AndAlso Click(Part(Main(), "ConfigurationMenuItem")),
+            Function()
+                If settings() Is Nothing Then Return False
+                Dim tree As TreeView = Part(settings(), "ServerTree")
+                Return Post(Sub() tree.SelectedNode = Nodes(tree.Nodes).First(Function(n) n.Text = "Domain Settings"))
+            End Function,
+            Function() settings() IsNot Nothing AndAlso Part(settings(), "AddNewServerButton").Enabled AndAlso Click(Part(settings(), "AddNewServerButton")),
+            Function() SpecifyTheDC() AndAlso Click(Part(Window("frmDCSelection"), "cmdOK")),
+            Function()
+                If Window("MessageBoxForm") Is Nothing Then Return False
+                refused = Answer(Window("MessageBoxForm"), "OK")
+                Return True
+            End Function,
+            Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "cmdCancel")),
+            Function() settings() IsNot Nothing AndAlso Click(Part(settings(), "OkButton")))
+        Assert.Equal("The specified domain already available in Connection Manager.", refused)
     End Sub
 
     <Fact>
