@@ -63,9 +63,9 @@ Friend Class frmAdvanced
     Private Sub OkButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkButton.Click
         If gAdvTaskInfo IsNot Nothing Then
             With gAdvTaskInfo
-                .StartDate = StartDatePicker.Value.ToString("MM/dd/yyyy")
+                .StartDate = StartDatePicker.Value.ToShortDateString()
                 .EndDateSelected = EndDateCheck.Checked
-                .EndDate = If(EndDateCheck.Checked, EndDatePicker.Value.ToString("MM/dd/yyyy"), "")
+                .EndDate = If(EndDateCheck.Checked, EndDatePicker.Value.ToShortDateString(), "")
                 .RepeatTask = RepeatCheck.Checked
                 .RepeatCount = If(RepeatCheck.Checked, CInt(IntervalValue.Value), 0)
                 .RepeatDuration = If(RepeatCheck.Checked, CInt(DurationValue.Value), 0)

@@ -45,6 +45,14 @@ Public Class CommonFunctionsTests
         Assert.Equal(0, CInt(args(1).ScheduleType))
         Assert.Equal(3, CInt(args(1).Interval))
         Assert.Equal("12/20/2026", args(1).StartDate)
+        ' Read and saved again under a day-first culture, the task keeps its date.
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        args = {taskName, Activator.CreateInstance(settingsType, True)}
+        Assert.True(CallFunction("GetTaskDetails", args))
+        Assert.True(CallFunction("SaveTask", True, args(1)))
+        args = {taskName, Activator.CreateInstance(settingsType, True)}
+        Assert.True(CallFunction("GetTaskDetails", args))
+        Assert.Equal(New Date(2026, 12, 20), CDate(args(1).StartDate))
 
         Dim log As String = Pelvera.ADChangeTracker.Common.Product.CurrentPath("ADChangeTrackerErrorLog.Log")
         Directory.CreateDirectory(Path.GetDirectoryName(log))

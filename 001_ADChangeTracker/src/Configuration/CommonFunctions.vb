@@ -713,9 +713,11 @@ Namespace Configuration
             End Select
             Select Case objSchedule.ScheduleType
                 Case 0, 1, 2, 3, 4
-                    ATaskInfo.StartDate = CDate(objSchedule.StartDate).ToString("MM/dd/yyyy")
-                    ATaskInfo.EndDate = CDate(objSchedule.EndDate).ToString("MM/dd/yyyy")
-                    ATaskInfo.StartTime = objSchedule.StartDate & " " & objSchedule.StartTime
+                    ' The scheduler holds month-first dates; they are handed on in the current
+                    ' culture's form, which CDate reads back when the task is saved.
+                    ATaskInfo.StartDate = Date.ParseExact(objSchedule.StartDate, "MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture).ToShortDateString()
+                    ATaskInfo.EndDate = Date.ParseExact(objSchedule.EndDate, "MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture).ToShortDateString()
+                    ATaskInfo.StartTime = ATaskInfo.StartDate & " " & objSchedule.StartTime
                     ' An empty end date means the task has no end date.
                     ATaskInfo.EndDateSelected = (objSchedule.EndDate <> "")
                     objSchedule.GetRepeatTask(varInterval, varDuration, ATaskInfo.RepeatFlag)
@@ -849,12 +851,12 @@ Namespace Configuration
                 Case 0, 1, 2, 3, 4
                     ' CDate parses the stored dates with the current culture, and the scheduler
                     ' receives them as MM/dd/yyyy.
-                    strTemp = CDate(ATaskInfo.StartDate).ToString("MM/dd/yyyy")
+                    strTemp = CDate(ATaskInfo.StartDate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
                     objSchedule.StartDate = strTemp
                     strTemp = ATaskInfo.StartTime
                     objSchedule.StartTime = strTemp
                     If ATaskInfo.EndDateSelected Then
-                        strTemp = CDate(ATaskInfo.EndDate).ToString("MM/dd/yyyy")
+                        strTemp = CDate(ATaskInfo.EndDate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
                         objSchedule.EndDate = strTemp
                     Else
                         objSchedule.EndDate = ""
