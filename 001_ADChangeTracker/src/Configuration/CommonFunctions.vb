@@ -1638,27 +1638,27 @@ L1:
                 mOutlookFormatQueries = New Dictionary(Of String, String)
 
                 mOutlookFormatQueries.Add("Today", "SELECT [Report Generated Date] FROM [" & strTableName & "] WHERE [Host Name]=" & Quotes(strHostName) _
-                                          & " AND [Report Generated Date]>=" & Quotes(Today.ToString()) _
+                                          & " AND [Report Generated Date]>=" & Quotes(Today.ToString("s")) _
                                           & " ORDER BY 1 ASC")
 
                 mOutlookFormatQueries.Add("Yesterday", "SELECT [Report Generated Date] FROM [" & strTableName & "] WHERE [Host Name]=" & Quotes(strHostName) _
-                                          & " AND [Report Generated Date]>=" & Quotes(Today.AddDays(-1).ToString()) _
-                                          & " AND [Report Generated Date]<" & Quotes(Today.ToString()) _
+                                          & " AND [Report Generated Date]>=" & Quotes(Today.AddDays(-1).ToString("s")) _
+                                          & " AND [Report Generated Date]<" & Quotes(Today.ToString("s")) _
                                           & " ORDER BY 1 ASC")
 
                 mOutlookFormatQueries.Add("Last Week", "SELECT [Report Generated Date] FROM [" & strTableName & "] WHERE [Host Name]=" & Quotes(strHostName) _
-                                          & " AND [Report Generated Date]>=" & Quotes(Today.AddDays(-7).ToString()) _
-                                          & " AND [Report Generated Date]<" & Quotes(Today.AddDays(-1).ToString()) _
+                                          & " AND [Report Generated Date]>=" & Quotes(Today.AddDays(-7).ToString("s")) _
+                                          & " AND [Report Generated Date]<" & Quotes(Today.AddDays(-1).ToString("s")) _
                                           & " ORDER BY 1 ASC")
 
 
                 mOutlookFormatQueries.Add("Last Month", "SELECT [Report Generated Date] FROM [" & strTableName & "] WHERE [Host Name]=" & Quotes(strHostName) _
-                                          & " AND [Report Generated Date]>=" & Quotes(Today.AddDays(-30).ToString()) _
-                                          & " AND [Report Generated Date]<" & Quotes(Today.AddDays(-7).ToString()) _
+                                          & " AND [Report Generated Date]>=" & Quotes(Today.AddDays(-30).ToString("s")) _
+                                          & " AND [Report Generated Date]<" & Quotes(Today.AddDays(-7).ToString("s")) _
                                           & " ORDER BY 1 ASC")
 
                 mOutlookFormatQueries.Add("Older", "SELECT [Report Generated Date] FROM [" & strTableName & "] WHERE [Host Name]=" & Quotes(strHostName) _
-                                          & " AND [Report Generated Date]<" & Quotes(Today.AddDays(-30).ToString()) _
+                                          & " AND [Report Generated Date]<" & Quotes(Today.AddDays(-30).ToString("s")) _
                                           & " ORDER BY 1 ASC")
 
                 Return mOutlookFormatQueries
