@@ -2073,7 +2073,13 @@ L1:
                 If Not strTempDCName Is Nothing Then
                     objCtxType = DirectoryServices.ActiveDirectory.DirectoryContextType.DirectoryServer
                     OpenContext(objCtxType, strTempDCName, strUserName, strPassword, objCtx)
-                    obj = DirectoryServices.ActiveDirectory.ActiveDirectorySchema.GetSchema(objCtx)
+                    Try
+                        obj = DirectoryServices.ActiveDirectory.ActiveDirectorySchema.GetSchema(objCtx)
+                    Catch ex2 As Exception When Not TypeOf ex2 Is UnauthorizedAccessException
+                        ' A retry that fails other than on access also yields Nothing.
+                        WriteToLog(MODULE_NAME, "selectsuitableconnectionformat", ex2.Message & "-using the dc name" & strTempDCName, 0, "")
+                        objCtx = Nothing
+                    End Try
                 End If
 
                 Return objCtx
