@@ -273,22 +273,7 @@ Public Class NewUserRunTests
     End Sub
 
     <Fact>
-    Public Sub SettingsWindowClosesOnOkAfterADomainEdit()
-        Dim settings As Func(Of Form) = Function() Window("ConfigurationSettingsForm")
-        Run({},
-            Function() Main() IsNot Nothing AndAlso Click(Part(Main(), "ConfigurationMenuItem")),
-            Function()
-                If settings() Is Nothing Then Return False
-                Dim tree As TreeView = Part(settings(), "ServerTree")
-                Return Post(Sub() tree.SelectedNode = Nodes(tree.Nodes).First(Function(n) n.Text = "Domain Settings"))
-            End Function,
-            Function() settings() IsNot Nothing AndAlso Part(settings(), "EditServerButton").Enabled AndAlso Click(Part(settings(), "EditServerButton")),
-            Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "cmdOK")),
-            Function() settings() IsNot Nothing AndAlso Click(Part(settings(), "OkButton")))
-    End Sub
-
-    <Fact>
-    Public Sub AddingAConnectedDomainAgainIsRefused()
+    Public Sub DomainSettingsRefuseAConnectedDomainAndCloseOnOkAfterAnEdit()
         Dim settings As Func(Of Form) = Function() Window("ConfigurationSettingsForm")
         Dim refused As String = Nothing
         Run({},
@@ -306,6 +291,8 @@ Public Class NewUserRunTests
                 Return True
             End Function,
             Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "cmdCancel")),
+            Function() settings() IsNot Nothing AndAlso Part(settings(), "EditServerButton").Enabled AndAlso Click(Part(settings(), "EditServerButton")),
+            Function() Window("frmDCSelection") IsNot Nothing AndAlso Click(Part(Window("frmDCSelection"), "cmdOK")),
             Function() settings() IsNot Nothing AndAlso Click(Part(settings(), "OkButton")))
         Assert.Equal("The specified domain already available in Connection Manager.", refused)
     End Sub
